@@ -16,6 +16,11 @@ Module ControlCharsModule
     Public Const US As Byte = 31 'US Unit Separator
     Public Const OSLASH As Byte = 216 'Øslash Charcter
 
+    'Text joined into strings
+    Public Const COMMA As String = ","
+    Public Const CRLF As String = vbCrLf
+    Public Const DOT As String = "."
+
     Public Function RemoveAllNonPrintableCharacters(ByVal instring As String) As String
 
         Try

@@ -22,7 +22,7 @@ Partial Public Class MainForm
             ActiveFrequencyDataGrid.AllowUserToResizeRows = False
             ActiveFrequencyDataGrid.ReadOnly = True
             ActiveFrequencyDataGrid.RowHeadersVisible = False
-            ActiveFrequencyDataGrid.AutoResizeColumnHeadersHeight()
+            If ActiveFrequencyDataGrid.ColumnCount > 0 Then ActiveFrequencyDataGrid.AutoResizeColumnHeadersHeight()
             ' This is the form's property, not the grid's.
             DoubleBuffered = True
             ActiveFrequencyDataGrid.BringToFront()

@@ -405,7 +405,7 @@ Partial Public Class MainForm
         End If
         ' Uses the grid row index directly as a DisplayDataTable position, so grid row order must
         ' match the table order.
-        Message += " Row = " + CStr(e.RowIndex) + " GroundStation = " & DisplayDataTable(e.RowIndex)("GroundStationName") & " Column = " & e.ColumnIndex & " " & DisplayDataTable(e.RowIndex)(e.ColumnIndex)
+        Message += " Row = " + CStr(e.RowIndex) + " GroundStation = " & DisplayDataTable.Rows(e.RowIndex)("GroundStationName") & " Column = " & e.ColumnIndex & " " & DisplayDataTable.Rows(e.RowIndex)(e.ColumnIndex)
         SyncLock (MainModule.SyncLocks.WriteToDebugDataFileDatalock)
             WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - " + Message + vbNewLine + " after ThrowException @ " + Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") + " UTC", False)
         End SyncLock

@@ -290,7 +290,7 @@ Partial Public Class MainForm
             If CurrentLogFileDay = 0 Then
 
                 ' Debug and main Log file setup
-                CurrentLogFileDay = Day(CurrentLogDateTime)
+                CurrentLogFileDay = DateAndTime.Day(CurrentLogDateTime)
 
                 ' WriteToDebugOutput output file
                 SyncLock SyncLocks.WriteToDebugDataFileDatalock
@@ -322,10 +322,10 @@ Partial Public Class MainForm
             Else
 
                 ' If midnight rollover has happened then set new current day
-                If CurrentLogFileDay <> Day(CurrentLogDateTime) Then
+                If CurrentLogFileDay <> DateAndTime.Day(CurrentLogDateTime) Then
 
                     ' Assume GMT midnight rollover has happened in a different day
-                    CurrentLogFileDay = Day(CurrentLogDateTime)
+                    CurrentLogFileDay = DateAndTime.Day(CurrentLogDateTime)
 
                     ' Reset current log filenames with new YYMMDD
                     ' Debug and main Log file setup

@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Imports System.Data
 Imports System.Threading
 
-Module MainModule
+Public Module MainModule
 
     Public Structure ActiveFrequencyDataStructure
         Dim GroundStationName As String
@@ -126,7 +126,9 @@ Module MainModule
     ''' <summary>
     ''' Blocks the calling thread for the given number of milliseconds.
     ''' </summary>
-    Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Public Sub Sleep(ByVal dwMilliseconds As Integer)
+        Thread.Sleep(dwMilliseconds)
+    End Sub
 
     Public DefaultDataGridLineColour As Color = Color.Black
     Public DefaultDataGridBackgroundColour As Color = Color.White

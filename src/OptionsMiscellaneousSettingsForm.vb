@@ -165,12 +165,12 @@ Public Class OptionsMiscellaneousSettingsForm
             If CInt(InputPortNumberTextBox.Text) > 0 Then
                 My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)
             Else
-                MsgBox("Input Port Number must be greater than 0", vbOKOnly + vbExclamation, "HFDL Active Frequencies v2.0.14")
+                MsgBox("Input Port Number must be greater than 0", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
                 Exit Sub
             End If
             My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)
         Else
-            MsgBox("Input Port Number must be numeric", vbOKOnly + vbExclamation, "HFDL Active Frequencies v2.0.14")
+            MsgBox("Input Port Number must be numeric", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
             Exit Sub
         End If
 
@@ -247,7 +247,7 @@ Public Class OptionsMiscellaneousSettingsForm
         ' Reached on Cancel or the window's close box; only the date format default in Load has
         ' been written by then.
         If OptionsMiscellaneousSettingsChangeMade = True Then
-            MsgBox("Changes discarded", vbOKOnly + vbInformation, "HFDL Active Frequencies v2.0.14")
+            MsgBox("Changes discarded", vbOKOnly Or vbInformation, "HFDL Active Frequencies v2.0.14")
         End If
 
         ' Runs on every close path, whether Save or Cancel.

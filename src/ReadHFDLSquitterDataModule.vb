@@ -618,7 +618,7 @@ Module ReadHFDLSquitterDataModule
                         ' version and the message with its line breaks, separated by RS.
                         If FeedSystemTableVersion > SystemTableVersionNumber Then
                             If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & "dumphfdl" & RS & FeedSystemTableVersion & RS & inMessageWithCRLF
+                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & "dumphfdl" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                                 ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                             End If
                         End If
@@ -632,7 +632,7 @@ Module ReadHFDLSquitterDataModule
                             ' station reaching this point, so one message can raise it several
                             ' times.
                             If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & "dumphfdl" & RS & FeedSystemTableVersion & RS & inMessageWithCRLF
+                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & "dumphfdl" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                                 ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                             End If
                         End If
@@ -1012,7 +1012,7 @@ Module ReadHFDLSquitterDataModule
                     outFrequencies = Nothing
                     If FeedSystemTableVersion > SystemTableVersionNumber Then
                         If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                            DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using PC-HFDL" & RS & FeedSystemTableVersion & RS & inMessageWithCRLF
+                            DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using PC-HFDL" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                             ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                         End If
                     End If
@@ -1023,7 +1023,7 @@ Module ReadHFDLSquitterDataModule
                 'If the feed system table version is the next version then we will show it in the notification dialog box 
                 If FeedSystemTableVersion > SystemTableVersionNumber Then
                     If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                        DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using PC-HFDL" & RS & FeedSystemTableVersion & RS & inMessageWithCRLF
+                        DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using PC-HFDL" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                         ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                     End If
                 End If
@@ -1423,7 +1423,7 @@ Module ReadHFDLSquitterDataModule
                 outFrequencies = Nothing
                 If FeedSystemTableVersion > SystemTableVersionNumber Then
                     If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                        SystemTableMessage = "Received from " & SquitterGroundStationName & " using MultiPSK" & RS & FeedSystemTableVersion & RS & inMessageWithCRLF
+                        SystemTableMessage = "Received from " & SquitterGroundStationName & " using MultiPSK" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                         ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, SystemTableMessage)
                     End If
                 End If
@@ -1434,7 +1434,7 @@ Module ReadHFDLSquitterDataModule
             'If the feed system table version is the next version then we will show it in the notification dialog box 
             If FeedSystemTableVersion > SystemTableVersionNumber Then
                 If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                    SystemTableMessage = "Received from " & SquitterGroundStationName & " using MultiPSK" & RS & FeedSystemTableVersion & RS & inMessageWithCRLF
+                    SystemTableMessage = "Received from " & SquitterGroundStationName & " using MultiPSK" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                     ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, SystemTableMessage)
                 End If
             End If
@@ -1482,7 +1482,7 @@ Module ReadHFDLSquitterDataModule
             Templine = Split(inStr, ChrW(31))
             tempAVAL.AVALText = UCase(Templine(0))
             tempAVAL.ApplicationNameAndVersion = Templine(1)
-            tempAVAL.DateAndTime = DateTime.ParseExact(Left(Templine(2), 14), "yyyyMMddHH:mm:ss", CultureInfo.InvariantCulture)
+            tempAVAL.DateAndTime = DateTime.ParseExact(Left(Templine(2), 14), "yyyyMMddHHmmss", CultureInfo.InvariantCulture)
             tempAVAL.MACAddress = Templine(3)
             tempAVAL.NameId = Templine(4)
             tempAVAL.DisplayFeedNo = Templine(5)

@@ -233,6 +233,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
             cmd.CommandText = "INSERT INTO ActiveFrequencies("
             cmd.CommandText &= "GroundStationName, Frequency, ActivatedAt, ActivatedBy, DeactivatedAt, DeActivatedBy) "
             cmd.CommandText &= "VALUES(@GroundStationName, @Frequency, @ActivatedAt, @ActivatedBy, @DeActivatedAt, @DeActivatedBy)"
+            cmd.Connection = sqlconnection1
             cmd.Prepare()
             ' All rows go in under one transaction. If any row throws, the commit is skipped and
             ' leaving the Using block disposes the uncommitted transaction, so none of the batch
@@ -253,8 +254,8 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                         ' New rows are stored open, with NULL deactivation fields.
                         ' UpdateDeActivatedDate and DeleteIncompleteActiveFrequencies find open
                         ' rows by that NULL.
-                        cmd.Parameters.AddWithValue("@DeactivatedAt", DBNull.Value)
-                        cmd.Parameters.AddWithValue("@DeactivatedBy", DBNull.Value)
+                        cmd.Parameters.AddWithValue("@DeActivatedAt", DBNull.Value)
+                        cmd.Parameters.AddWithValue("@DeActivatedBy", DBNull.Value)
 
                         Try
                             cmd.Connection = sqlconnection1
