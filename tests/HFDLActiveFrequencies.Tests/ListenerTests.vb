@@ -1,0 +1,150 @@
+''' <summary>
+''' Issue 3: the main window behind the expiry check, Start, and squitters from each decoder.
+''' </summary>
+Public Class ListenerTests
+
+    <Fact>
+    Public Sub MainWindowLoadsOneRowPerStation()
+        OnWindowThread(Sub()
+                           Dim Window = LoadMainWindow()
+                           Assert.Equal({"Shannon", "Reykjavik", "Riverhead"}, Window.ActiveFrequencyDataGrid.Rows.Cast(Of DataGridViewRow).Select(Function(Row) CStr(Row.Cells("DisplayGroundStationName").Value)))
+                           Assert.Equal("Gnd Station", Window.ActiveFrequencyDataGrid.Columns("DisplayGroundStationName").HeaderText)
+                           Assert.False(Window.ActiveFrequencyDataGrid.Columns("SORTReceivedSQAt").Visible)
+                           Assert.True(Window.StartToolStripMenuItem.Enabled)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StartCreatesDatabaseDeletesOpenRecordsAndListens()
+        OnWindowThread(Sub()
+                           Dim Window = LoadMainWindow()
+                           HFDLActiveFrequenciesDatabaseFilename = Path.Combine(LogFolder, "HFDLActiveFrequencies.sqb")
+                           Dim Database As New SQLiteDBHFDLActiveFrequenciesClass
+                           Database.SetHFDLActiveDatabaseFilename(HFDLActiveFrequenciesDatabaseFilename)
+                           Database.CreateHFDLActiveFrequenciesDB()
+                           Database.InsertActivatedData({New ActiveFrequencyDataStructure With {.GroundStationName = "Shannon", .Frequency = "8942", .ActivatedAt = Now, .ActivatedBy = "Shannon"}})
+                           Assert.Equal(1, DatabaseRecords("Shannon", "8942").Rows.Count)
+
+                           StartListening(Window)
+                           StopListening(Window)
+                           Assert.Equal(0, DatabaseRecords("Shannon", "8942").Rows.Count)
+                           Assert.Equal(ApplicationStatusEnum.APPLICATIONSTATUSRUNNING, ApplicationStatus)
+                           Assert.False(Window.StartToolStripMenuItem.Enabled)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DumphfdlSquitterReachesGridLogsAndDatabase()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter())
+                           Assert.True(WaitFor(Function() Window.ActiveFrequencyDataGrid.Rows(0).Cells("Status").Value.ToString = "Squitter"))
+                           Assert.Equal({11384, 8942}, {StationRow("Shannon")("Frequency1"), StationRow("Shannon")("Frequency2")})
+                           Assert.Equal(5720, StationRow("Reykjavik")("Frequency1"))
+                           Assert.Equal("", StationRow("Reykjavik")("Status"))
+                           Assert.Equal(3, LogFile("HFDLReceivedFrequencies").Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+                           Assert.Contains("Shannon Activated,Reykjavik,5720,", LogFile("HFDLActiveFrequencies"))
+                           Dim Records = DatabaseRecords("Shannon", "11384")
+                           Assert.Equal("Shannon", Records.Rows(0)("ActivatedBy"))
+                           Assert.True(IsDBNull(Records.Rows(0)("DeActivatedAt")))
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PCHFDLSquitterReachesGridLogsAndDatabase()
+        WhileListening(Sub(Window)
+                           Send(PCHFDLSquitter())
+                           Assert.True(WaitFor(Function() StationRow("Riverhead")("Frequency1") IsNot DBNull.Value))
+                           Assert.Equal(8843, StationRow("Riverhead")("Frequency1"))
+                           Assert.Equal("Squitter", StationRow("Shannon")("Status"))
+                           Assert.Contains(",Riverhead,8843", LogFile("HFDLReceivedFrequencies"))
+                           Assert.Contains("Shannon Activated,Riverhead,8843,", LogFile("HFDLActiveFrequencies"))
+                           Assert.Equal(1, DatabaseRecords("Riverhead", "8843").Rows.Count)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MultiPSKSquitterReachesGridLogsAndDatabase()
+        WhileListening(Sub(Window)
+                           Send(MultiPSKSquitter())
+                           Assert.True(WaitFor(Function() StationRow("Reykjavik")("Frequency1") IsNot DBNull.Value))
+                           Assert.Equal({8977, 5720}, {StationRow("Reykjavik")("Frequency1"), StationRow("Reykjavik")("Frequency2")})
+                           Assert.Equal("Squitter", StationRow("Reykjavik")("Status"))
+                           Assert.Contains("Reykjavik Activated,Reykjavik,8977,", LogFile("HFDLActiveFrequencies"))
+                           Assert.Equal(1, DatabaseRecords("Reykjavik", "5720").Rows.Count)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DroppedFrequencyIsDeactivated()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter())
+                           Assert.True(WaitFor(Function() StationRow("Shannon")("Frequency2") IsNot DBNull.Value))
+                           Send(DumphfdlSquitter(ShannonFrequencies:="8942.0"))
+                           Assert.True(WaitFor(Function() StationRow("Shannon")("Frequency2") Is DBNull.Value))
+                           Assert.Equal(8942, StationRow("Shannon")("Frequency1"))
+                           Assert.Contains("Shannon DeActivated,Shannon,11384,", LogFile("HFDLActiveFrequencies"))
+                           Dim Records = DatabaseRecords("Shannon", "11384")
+                           Assert.False(IsDBNull(Records.Rows(0)("DeActivatedAt")))
+                           Assert.Equal("Shannon", Records.Rows(0)("DeActivatedBy"))
+                           Assert.True(IsDBNull(DatabaseRecords("Shannon", "8942").Rows(0)("DeActivatedAt")))
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownStationGoesToBadDataAndTheMessageIsDropped()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter(Station:="Gander"))
+                           Assert.True(WaitFor(Function() LogFile("HFDLActiveFrequencies_BadData").Contains("Ground Station name Gander not found")))
+                           Assert.Equal("", LogFile("HFDLReceivedFrequencies"))
+                           Assert.True(IsDBNull(StationRow("Reykjavik")("Frequency1")))
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FrequenciesAndVersionsTheTableDoesNotHoldAreRejected()
+        File.WriteAllText(IniFile, "[LOGBADDATASETTINGS]" & vbCrLf & "LOGBADDATADUMPHFDL=True" & vbCrLf)
+        Try
+            WhileListening(Sub(Window)
+                               ' A frequency that the table does not hold for the station drops the message.
+                               Send(DumphfdlSquitter(ShannonFrequencies:="8942.0, 8977.0"))
+                               Assert.True(WaitFor(Function() LogFile("HFDLActiveFrequencies_BadData").Contains("Incorrect frequency 8977 assigned to Shannon")))
+                               ' So does one that is not of 4 or 5 digits.
+                               Send(DumphfdlSquitter(ShannonFrequencies:="8942.0, 123.0"))
+                               Assert.True(WaitFor(Function() LogFile("HFDLActiveFrequencies_BadData").Contains("Invalid frequency 123 in Shannon")))
+                               Assert.Equal("", LogFile("HFDLReceivedFrequencies"))
+                               ' Another table version is logged, and the message is still taken.
+                               Send(DumphfdlSquitter(Version:=50))
+                               Assert.True(WaitFor(Function() StationRow("Shannon")("Frequency1") IsNot DBNull.Value))
+                               Assert.Contains("version 50 is not the same as your defined System Table version 51", LogFile("HFDLActiveFrequencies_BadData"))
+                               Assert.Empty(Application.OpenForms.Cast(Of Form).Where(Function(Open) Open.Text = "System Table Alert"))
+                           End Sub)
+        Finally
+            File.Delete(IniFile)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NextTableVersionOpensTheAlertWithItsThreeFields()
+        WhileListening(Sub(Window)
+                           Dim Message = DumphfdlSquitter(Version:=52)
+                           Send(Message)
+                           Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(Open) Open.Text = "System Table Alert")))
+                           Dim Alert = HFDLActiveFrequencies.My.MyProject.Forms.AlertForm
+                           Assert.Equal("*** POSSIBLE NEW SYSTEM TABLE 52 Also check 'BadData' file ***", Alert.AlertLabel.Text)
+                           Assert.Equal("Received from Shannon using dumphfdl" & vbLf & vbLf & Message, Alert.AlertRichTextBox.Text.Replace(vbCrLf, vbLf))
+                           Alert.Close()
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DisplayByFrequencyHasOneRowPerStationAndFrequency()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter())
+                           Assert.True(WaitFor(Function() DisplayDataTableByFrequency.Select("Frequency1 = 11384").Length = 1))
+                           Dim Rows = DisplayDataTableByFrequency.Select("", "GroundStationName, Frequency1").Select(Function(Row) Row("GroundStationName") & " " & Row("Frequency1").ToString & " " & Row("Status").ToString)
+                           Assert.Equal({"Reykjavik 5720 ", "Riverhead  ", "Shannon 8942 Squitter", "Shannon 11384 Squitter"}, Rows)
+                           Assert.False(Window.ActiveFrequencyDataGrid.Columns("Frequency2").Visible)
+                       End Sub, DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT)
+    End Sub
+
+End Class
