@@ -100,6 +100,10 @@ Friend Module BehindTheExpiryCheck
         Invoke(Window, "InitialiseHFDLActiveFrequenciesConfigurationSettings")
         AutoStart = CommandLineAutoStartModule.GetCommandLineAutoStartValue()
         Invoke(Window, "ReadHFDLActiveFrequenciesConfigurationFile")
+        If DisplayGroundStationLocalTimes Then
+            LoadGroundStationTimeZones(Path.Combine(HFDLActiveFrequencies.My.MyProject.Application.Info.DirectoryPath, HFDLGROUNDSTATIONSTIMEZONEFILENAMETEXT))
+            CalculateGroundStationsLocalTimes()
+        End If
         Invoke(Window, "CheckMidnightRollover")
         LoadHFDLSystemTable(Settings.HFDLSystemTableFilename)
         NUMBEROFCOLUMNS = 24
