@@ -108,6 +108,9 @@ Friend Module BehindTheExpiryCheck
         LoadHFDLSystemTable(Settings.HFDLSystemTableFilename)
         NUMBEROFCOLUMNS = 24
         Window.LoadMainForm()
+        If AutoStart Then
+            Invoke(Window, "StartApplication")
+        End If
         Return Window
     End Function
 

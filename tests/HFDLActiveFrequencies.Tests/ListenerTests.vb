@@ -34,6 +34,24 @@ Public Class ListenerTests
     End Sub
 
     <Fact>
+    Public Sub AutostartInTheIniFileStartsListeningAtLoad()
+        File.WriteAllText(IniFile, "[USERSETTINGS]" & vbCrLf & "AUTOSTART=True" & vbCrLf)
+        Try
+            OnWindowThread(Sub()
+                               Dim Window = LoadMainWindow()
+                               Try
+                                   Assert.True(ReadHFDLActiveFrequenciesDataBackgroundWorker.IsBusy)
+                                   Assert.True(File.Exists(Path.Combine(LogFolder, "HFDLActiveFrequencies.sqb")))
+                               Finally
+                                   StopListening(Window)
+                               End Try
+                           End Sub)
+        Finally
+            File.Delete(IniFile)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DumphfdlSquitterReachesGridLogsAndDatabase()
         WhileListening(Sub(Window)
                            Send(DumphfdlSquitter())
