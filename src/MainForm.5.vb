@@ -176,7 +176,7 @@ Partial Public Class MainForm
                     End If
                 Next
 
-                If ActiveFrequencyDataGrid.SortOrder = SortOrder.Descending Then
+                If CurrentSortedDirection = ComponentModel.ListSortDirection.Descending Then
                     DataGridHeader = DataGridHeader & "Descending"
                 Else
                     DataGridHeader = DataGridHeader & "Ascending"
