@@ -47,9 +47,9 @@ Module ReadHFDLSquitterDataModule
 
     Private ErrorDisplay As New ErrorDisplayClass
     ''' <summary>
-    ''' Updated from the first station of each accepted message. The Extract routines read it
-    ''' for the notification text while a message's first station is still being parsed, before
-    ''' it is updated.
+    ''' The station that sent the message: cleared for each message and set from its first
+    ''' station as soon as the Extract routines have its name, so that the notification text
+    ''' names the sender even while the first station is still being parsed.
     ''' </summary>
     Private SquitterGroundStationName As String = ""
 
@@ -193,6 +193,7 @@ Module ReadHFDLSquitterDataModule
             ' Reset on every message so that a version read from an earlier datagram never
             ' carries over into the checks and notifications for this one.
             FeedSystemTableVersion = 0
+            SquitterGroundStationName = ""
             AddRecord = New HFDLActiveFrequencyDataStructure
             ' An empty array has UBound -1, so the first ReDim Preserve below creates element
             ' 0.
@@ -519,6 +520,7 @@ Module ReadHFDLSquitterDataModule
                         ' station is unknown; the caller treats "" as a reason to drop the
                         ' message.
                         outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, "dumpHFDL")
+                        If Len(SquitterGroundStationName) = 0 Then SquitterGroundStationName = outGroundStationName
                         If Len(outGroundStationName) = 0 Then
                             Exit Sub
                         End If
@@ -694,6 +696,7 @@ Module ReadHFDLSquitterDataModule
             DatetimeCurrent = Now  'get as close to the receive time of the message as possible so that we can use the time to calculate timer delays
 
             FeedSystemTableVersion = 0
+            SquitterGroundStationName = ""
             AddRecord = New HFDLActiveFrequencyDataStructure
             ReDim AddRecord.GroundStationData(-1)
 
@@ -764,7 +767,7 @@ Module ReadHFDLSquitterDataModule
                         End If
 
                         StartPosition = InStr(SplitArray(i), PCHFDLDBTEXT)                          'check if system table version number supplied (did not appear until ~August 2023)
-                        inSystemTableVersion = Trim(Mid(SplitArray(i), StartPosition + Len(PCHFDLSYSTEMTABLEVERSIONTEXT), 3))
+                        inSystemTableVersion = Trim(Mid(SplitArray(i), StartPosition + Len(PCHFDLDBTEXT), 3))
                         ' A version that differs from SystemTableVersionNumber, or one that is
                         ' not numeric, is logged, but the message is still processed.
                         If IsNumeric(inSystemTableVersion) Then
@@ -821,7 +824,7 @@ Module ReadHFDLSquitterDataModule
                         'Tue Nov 21 14:02:00 (2023) UTC  DB= 164  GND= LSZH  Active freqs (Hz)-LSZH 8882000.0 KHz 11330000.0 KHz 17966000.0 KHz  [ 3]
                         '
                         i += 1
-                        While True
+                        While i <= UBound(SplitArray)
                             StartPosition = InStr(SplitArray(i), PCHFDLACTIVEFREQUENCIESTEXT)       'there may be more than one string containing a list of frequencies, find any other frequency lists. if none then exit
                             If StartPosition = 0 Then Exit While
                             ReDim SplitSystemTableMessage(-1)
@@ -946,6 +949,7 @@ Module ReadHFDLSquitterDataModule
                 End If
 
                 outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, "PC-HFDL")     'save the name of the groundstation which is used to collect each update from the system table
+                If Len(SquitterGroundStationName) = 0 Then SquitterGroundStationName = outGroundStationName
                 If Len(outGroundStationName) = 0 Then
                     'errors already logged
                     Exit Sub
@@ -1078,6 +1082,7 @@ Module ReadHFDLSquitterDataModule
         DatetimeCurrent = Now  'get as close to the receive time of the message as possible so that we can use the time to calculate timer delays
 
         FeedSystemTableVersion = 0
+        SquitterGroundStationName = ""
         AddRecord = New HFDLActiveFrequencyDataStructure
         ReDim AddRecord.GroundStationData(-1)
 
@@ -1328,10 +1333,12 @@ Module ReadHFDLSquitterDataModule
                         MainModule.WriteToBadDataOutputFile("ExtractMultiPSKGroundStationNameAndFrequencies - No Ground Station in " & inArray(inIndex) & " " & vbCrLf & inMessageWithCRLF, False)
                     End SyncLock
                 End If
+                outGroundStationName = ""
                 Exit Sub
             End If
 
             outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, "MultiPSK")     'save the ground station name
+            If Len(SquitterGroundStationName) = 0 Then SquitterGroundStationName = outGroundStationName
             If Len(outGroundStationName) = 0 Then
                 'errors already logged
                 Exit Sub

@@ -425,6 +425,14 @@ Module UpdateDataTableModule
                                                                                                 Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
                                                             )
                                                         End SyncLock
+                                                    ReDim Preserve ActiveFrequencyArray(0 To ActiveFrequencyArray.Length)
+
+                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).GroundStationName = inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName
+                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).ActivatedAt = inSquitterData.OriginatingDateTime
+                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).ActivatedBy = inSquitterData.OriginatingGroundStationName
+                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).Frequency = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount)
+                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).DeActivatedAt = Nothing
+                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).DeActivatedBy = ""
                                                         ' Jumps past the lookup of the original received
                                                         ' date, because a frequency not in the stored list
                                                         ' has no earlier date to restore. Execution then

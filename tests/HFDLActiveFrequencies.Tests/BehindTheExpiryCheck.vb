@@ -186,11 +186,12 @@ Friend Module BehindTheExpiryCheck
         Return If(File.Exists(Name), File.ReadAllText(Name), "")
     End Function
 
-    Friend Function DumphfdlSquitter(Optional Version As Integer = 51, Optional ShannonFrequencies As String = "8942.0, 11384.0", Optional Station As String = "Shannon", Optional MinutesAgo As Integer = 0) As String
+    ''' <summary>A squitter from Station, then Reykjavik's frequencies unless ReykjavikFrequencies is empty.</summary>
+    Friend Function DumphfdlSquitter(Optional Version As Integer = 51, Optional ShannonFrequencies As String = "8942.0, 11384.0", Optional Station As String = "Shannon", Optional MinutesAgo As Integer = 0, Optional ReykjavikFrequencies As String = "5720.0") As String
         Return "[" & Format(Now.ToUniversalTime().AddMinutes(-MinutesAgo), "yyyy-MM-dd HH:mm:ss") & " UTC] [8942.0 kHz] [10.2 Hz] [300 bps] [S]" & vbLf &
                "Uplink SPDU:" & vbLf & " Squitter: average for last 15 minutes" & vbLf & " System table version: " & Version & vbLf &
                " Ground station status:" & vbLf & "  ID: " & Station & vbLf & "   freqs line" & vbLf & "   Frequencies in use: " & ShannonFrequencies & " kHz" & vbLf &
-               "  ID: Reykjavik" & vbLf & "   freqs line" & vbLf & "   Frequencies in use: 5720.0 kHz" & vbLf & " end" & vbLf
+               If(ReykjavikFrequencies = "", "", "  ID: Reykjavik" & vbLf & "   freqs line" & vbLf & "   Frequencies in use: " & ReykjavikFrequencies & " kHz" & vbLf) & " end" & vbLf
     End Function
 
     Friend Function PCHFDLSquitter() As String

@@ -144,13 +144,60 @@ Public Class ListenerTests
     <Fact>
     Public Sub NextTableVersionOpensTheAlertWithItsThreeFields()
         WhileListening(Sub(Window)
-                           Dim Message = DumphfdlSquitter(Version:=52)
+                           ' A squitter from one station only: the alert names it while its line is parsed.
+                           Dim Message = DumphfdlSquitter(Version:=52, Station:="Riverhead", ShannonFrequencies:="8843.0", ReykjavikFrequencies:="")
                            Send(Message)
                            Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(Open) Open.Text = "System Table Alert")))
                            Dim Alert = HFDLActiveFrequencies.My.MyProject.Forms.AlertForm
                            Assert.Equal("*** POSSIBLE NEW SYSTEM TABLE 52 Also check 'BadData' file ***", Alert.AlertLabel.Text)
-                           Assert.Equal("Received from Shannon using dumphfdl" & vbLf & vbLf & Message, Alert.AlertRichTextBox.Text.Replace(vbCrLf, vbLf))
+                           Assert.Equal("Received from Riverhead using dumphfdl" & vbLf & vbLf & Message, Alert.AlertRichTextBox.Text.Replace(vbCrLf, vbLf))
                            Alert.Close()
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PCHFDLReadsAThreeDigitTableVersion()
+        WhileListening(Sub(Window)
+                           File.WriteAllText(Settings.HFDLSystemTableFilename, DUMPHFDLSYSTEMTABLE.Replace("version = 51", "version = 167"))
+                           LoadHFDLSystemTable(Settings.HFDLSystemTableFilename)
+                           Send(PCHFDLSquitter().Replace("DB = 51", "DB = 168"))
+                           Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(Open) Open.Text = "System Table Alert")))
+                           Assert.StartsWith("Received from Shannon using PC-HFDL", HFDLActiveFrequencies.My.MyProject.Forms.AlertForm.AlertRichTextBox.Text)
+                           HFDLActiveFrequencies.My.MyProject.Forms.AlertForm.Close()
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PCHFDLDatagramWithoutAFinalLineBreakIsTaken()
+        WhileListening(Sub(Window)
+                           Send(PCHFDLSquitter().TrimEnd())
+                           Assert.True(WaitFor(Function() StationRow("Riverhead")("Frequency1") IsNot DBNull.Value))
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MultiPSKMessageWithAnUnknownLaterStationIsDroppedWhole()
+        WhileListening(Sub(Window)
+                           Send(MultiPSKSquitter() & Format(Now.ToUniversalTime(), "HH:mm:ss") & " UTC Gander (Canada) 10027.0 kHz" & vbCrLf)
+                           ' Messages are taken in turn, so once the next one is in the grid the first is done with.
+                           Send(PCHFDLSquitter())
+                           Assert.True(WaitFor(Function() StationRow("Riverhead")("Frequency1") IsNot DBNull.Value))
+                           Assert.True(IsDBNull(StationRow("Reykjavik")("Frequency1")))
+                           Assert.DoesNotContain("Reykjavik", LogFile("HFDLActiveFrequencies"))
+                           Assert.DoesNotContain("Error 7", LogFile("HFDLActiveFrequencies_BadData"))
+                           Assert.Equal(0, DatabaseRecords("Reykjavik", "5720").Rows.Count)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AFrequencyAnotherStationNewlyReportsIsStored()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter())
+                           Assert.True(WaitFor(Function() StationRow("Reykjavik")("Frequency1") IsNot DBNull.Value))
+                           Send(DumphfdlSquitter(ReykjavikFrequencies:="5720.0, 8977.0"))
+                           Assert.True(WaitFor(Function() StationRow("Reykjavik")("Frequency2") IsNot DBNull.Value))
+                           Assert.Contains("Shannon Activated,Reykjavik,8977,", LogFile("HFDLActiveFrequencies"))
+                           Assert.Equal("Shannon", DatabaseRecords("Reykjavik", "8977").Rows(0)("ActivatedBy"))
                        End Sub)
     End Sub
 
