@@ -507,12 +507,7 @@ Module HFDLSystemTableModule
                 ValueStrings = Split(HFDLGroundStationTimeZones(iLoop), ",")
                 Dim StationName As String = ValueStrings(1) & ", " & ValueStrings(2)
                 GroundStationTimeZoneInfo = TimeZoneInfo.FindSystemTimeZoneById(ValueStrings(3))
-                ' BaseUtcOffset excludes daylight saving, which is added below as a fixed one-hour
-                ' shift when the zone is currently in daylight time.
-                TimeInTimeZone = Now.ToUniversalTime + GroundStationTimeZoneInfo.BaseUtcOffset
-                If GroundStationTimeZoneInfo.SupportsDaylightSavingTime AndAlso GroundStationTimeZoneInfo.IsDaylightSavingTime(DateTime.Now) Then
-                    TimeInTimeZone = TimeInTimeZone.Add(New TimeSpan(1, 0, 0))
-                End If
+                TimeInTimeZone = TimeZoneInfo.ConvertTimeFromUtc(Now.ToUniversalTime, GroundStationTimeZoneInfo)
 
                 ' The suffix uses the station's local day, which can differ from the UTC day in
                 ' the header.

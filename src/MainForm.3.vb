@@ -171,6 +171,8 @@ Partial Public Class MainForm
       If ActiveFrequencyDataGrid.RowCount > 0 Then
         Try
           ActiveFrequencyDataGrid.Font = My.Settings.DataGridFont
+          ActiveFrequencyDataGrid.DefaultCellStyle.Font = My.Settings.DataGridFont
+          ActiveFrequencyDataGrid.ColumnHeadersDefaultCellStyle.Font = My.Settings.DataGridFont
           ActiveFrequencyDataGrid.GridColor = My.Settings.ColourLineColour
           ActiveFrequencyDataGrid.BackgroundColor = My.Settings.ColourBackgroundColour
           ActiveFrequencyDataGrid.ClearSelection()

@@ -86,6 +86,7 @@ Partial Public Class MainForm
             Me.Height = DEFAULTFORMHEIGHT
             Me.Width = DEFAULTFORMWIDTH
         Else
+            Me.StartPosition = FormStartPosition.Manual
             Me.Left = FormSettings.FormX
             Me.Top = FormSettings.FormY
             Me.Height = FormSettings.FormHeight

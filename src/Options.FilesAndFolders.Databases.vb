@@ -22,6 +22,7 @@ Public Class OptionsFilesAndFoldersDatabasesForm
         FilesAndFoldersSettings = FormSettingsModule.GetFormSettings(My.Settings.OptionsFileAndFoldersDatabasesFormSettings)
         ' A stored X of 0 means no position was saved, so the CenterScreen start position is kept.
         If FilesAndFoldersSettings.FormX <> 0 Then
+            Me.StartPosition = FormStartPosition.Manual
             Me.Left = FilesAndFoldersSettings.FormX
             Me.Top = FilesAndFoldersSettings.FormY
             Me.Height = OPTIONSFILESANDFOLDERSDATABASESFORMHEIGHT

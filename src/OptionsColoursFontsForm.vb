@@ -53,6 +53,7 @@ Public Class OptionsColoursFontsForm
 
                 'move form back to where it was last closed
 
+                Me.StartPosition = FormStartPosition.Manual
                 Me.Left = ColoursFormSettings.FormX
                 Me.Top = ColoursFormSettings.FormY
 

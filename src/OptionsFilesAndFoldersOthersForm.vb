@@ -48,6 +48,7 @@ Public Class OptionsFilesAndFoldersOthersForm
         If OptionsFilesAndFoldersOthersFormSettings.FormX <> 0 Then
 
             ' OptionsFilesAndFoldersOthersFormSettings is not empty so set size and location
+            Me.StartPosition = FormStartPosition.Manual
             Me.Left = OptionsFilesAndFoldersOthersFormSettings.FormX
             Me.Top = OptionsFilesAndFoldersOthersFormSettings.FormY
             Me.Height = OPTIONSFILESANDFOLDERSOTHERSFORMHEIGHT

@@ -36,6 +36,7 @@ Public Class OptionsLogFilesForm
 
         If T.FormX <> 0 Then   ' otherwise form is minimized or in some other state
 
+            Me.StartPosition = FormStartPosition.Manual
             Me.Left = T.FormX
             Me.Top = T.FormY
             ' Height is always the fixed design height; only position and width are restored.

@@ -148,6 +148,7 @@ Public Class OptionsMiscellaneousSettingsForm
 
         ' An X of zero is taken as no saved position, so the form keeps its centre-screen start.
         If FormSettings.FormX <> 0 Then
+            StartPosition = FormStartPosition.Manual
             Left = FormSettings.FormX
             Top = FormSettings.FormY
         End If
@@ -266,7 +267,9 @@ Public Class OptionsMiscellaneousSettingsForm
         GroundStationTimeoutNumericUpDown.ValueChanged, _
         HomeSquitterTimeoutNumericUpDown.ValueChanged, _
         DisplayByFrequencyRadioButton.CheckedChanged, _
-        DisplayByGroundStationRadioButton.CheckedChanged
+        DisplayByGroundStationRadioButton.CheckedChanged, _
+        DisplayFullGroundStationNameCheckBox.CheckedChanged, _
+        DisplayDateColumnsCheckBox.CheckedChanged
 
         If OptionsMiscellaneousSettingsFormLoaded = True Then
             OptionsMiscellaneousSettingsChangeMade = True

@@ -23,6 +23,7 @@ Public Class StatisticsForm
         ' A zero X means no valid saved bounds. A window saved at exactly X = 0 is also left at
         ' the centered default.
         If FS.FormX <> 0 Then
+            Me.StartPosition = FormStartPosition.Manual
             Me.Left = FS.FormX
             Me.Top = FS.FormY
             Me.Height = FS.FormHeight

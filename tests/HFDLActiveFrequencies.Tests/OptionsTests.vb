@@ -27,6 +27,12 @@ Public Class OptionsTests
                            Assert.Equal(8.25F, Settings.DataGridFont.Size)
                            Assert.Equal(Color.White, Window.ActiveFrequencyDataGrid.BackgroundColor)
                            Assert.Equal(Color.Black, Window.ActiveFrequencyDataGrid.GridColor)
+                           ' A font chosen as the Font button leaves it in the sample reaches the cells and the headers.
+                           Window.OptionsColoursAndFontsToolStripMenuItem.PerformClick()
+                           Forms.OptionsColoursFontsForm.ResetToDefaultButton.PerformClick()
+                           Forms.OptionsColoursFontsForm.TextColourTextBox.Font = New Font(FontFamily.GenericMonospace, 12)
+                           Forms.OptionsColoursFontsForm.ColoursSaveButton.PerformClick()
+                           Assert.Equal({12.0F, 12.0F}, {Window.ActiveFrequencyDataGrid.DefaultCellStyle.Font.Size, Window.ActiveFrequencyDataGrid.ColumnHeadersDefaultCellStyle.Font.Size})
                        End Sub)
     End Sub
 
@@ -99,6 +105,21 @@ Public Class OptionsTests
                            Dim Grid = Window.ActiveFrequencyDataGrid
                            Assert.Equal("Shannon, Ireland", Grid.Rows(0).Cells("DisplayGroundStationName").Value)
                            Assert.Equal({True, False, True, False}, {Grid.Columns("ReceivedAt1").Visible, Grid.Columns("ReceivedAt2").Visible, Grid.Columns("Frequency1").Visible, Grid.Columns("Frequency2").Visible})
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheNameAndDateColumnCheckBoxesCountAsChanges()
+        OnWindowThread(Sub()
+                           Dim Window = LoadMainWindow()
+                           For Each Name In {"DisplayFullGroundStationNameCheckBox", "DisplayDateColumnsCheckBox"}
+                               Window.OptionsMiscellaneousSettingsToolStripMenuItem.PerformClick()
+                               Dim Dialog = Forms.OptionsMiscellaneousSettingsForm
+                               Dim Box = CType(Dialog.Controls.Find(Name, True)(0), CheckBox)
+                               Box.Checked = Not Box.Checked
+                               Assert.True(CBool(GetField(Dialog, "OptionsMiscellaneousSettingsChangeMade")))
+                               Dialog.MiscellaneousSettingsSaveButton.PerformClick()
+                           Next
                        End Sub)
     End Sub
 
