@@ -444,6 +444,8 @@ Module ReadHFDLSquitterDataModule
                 SystemTableMessage = SystemTableMessage & ReceivedString & COMMA & AddRecord.GroundStationData(r).GroundStationName & COMMA & AddRecord.GroundStationData(r).Frequency(s) & vbCrLf
             Next
         Next
+        ' A message that gave no frequency at all has nothing to log or store.
+        If Len(SystemTableMessage) = 0 Then Exit Sub
         ' Removes the two characters of the final vbCrLf, so the log file receives no trailing
         ' line break.
         SystemTableMessage = Left(SystemTableMessage, Len(SystemTableMessage) - 2)
@@ -891,6 +893,7 @@ Module ReadHFDLSquitterDataModule
             Next
         Next
 
+        If Len(SystemTableMessage) = 0 Then Exit Sub
         SystemTableMessage = Left(SystemTableMessage, Len(SystemTableMessage) - 2)
         SyncLock MainModule.SyncLocks.WriteToHFDLLogFilesDatalock
             MainModule.WriteToHFDLReceivedFrequenciesLogFile(SystemTableMessage)
@@ -1251,6 +1254,7 @@ Module ReadHFDLSquitterDataModule
                 DumpHFDLReceiveMessage = DumpHFDLReceiveMessage & ReceivedString & COMMA & AddRecord.GroundStationData(r).GroundStationName & COMMA & AddRecord.GroundStationData(r).Frequency(s) & vbCrLf
             Next
         Next
+        If Len(DumpHFDLReceiveMessage) = 0 Then Exit Sub
         DumpHFDLReceiveMessage = Left(DumpHFDLReceiveMessage, Len(DumpHFDLReceiveMessage) - 2)
         SyncLock MainModule.SyncLocks.WriteToHFDLLogFilesDatalock
             MainModule.WriteToHFDLReceivedFrequenciesLogFile(DumpHFDLReceiveMessage)

@@ -119,6 +119,18 @@ Public Class ListenerTests
     End Sub
 
     <Fact>
+    Public Sub SquittersThatGiveNoFrequencyAreDroppedAndListeningGoesOn()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter(ReykjavikFrequencies:="").Replace("   freqs line" & vbLf, ""))
+                           Send(PCHFDLSquitter().Replace(vbCrLf, " "))
+                           Send(MultiPSKSquitter().Replace(" 5720.0 kHz 8977.0 kHz", ""))
+                           Send(DumphfdlSquitter())
+                           Assert.True(WaitFor(Function() StationRow("Shannon")("Frequency1") IsNot DBNull.Value))
+                           Assert.DoesNotContain(vbCrLf & vbCrLf, LogFile("HFDLReceivedFrequencies"))
+                       End Sub)
+    End Sub
+
+    <Fact>
     Public Sub FrequenciesAndVersionsTheTableDoesNotHoldAreRejected()
         File.WriteAllText(IniFile, "[LOGBADDATASETTINGS]" & vbCrLf & "LOGBADDATADUMPHFDL=True" & vbCrLf)
         Try
