@@ -930,6 +930,8 @@ Module ReadHFDLSquitterDataModule
         Dim DeBugSystemTableMessage As String = ""
 
         ReDim outFrequencies(-1)
+        ' A line that gives no station leaves no name, so the caller drops the message.
+        outGroundStationName = ""
         Try
             For k = 0 To inArray.Length - 1
                 DeBugSystemTableMessage = DeBugSystemTableMessage & inArray(k) & vbCrLf

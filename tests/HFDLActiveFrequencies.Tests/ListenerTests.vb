@@ -188,13 +188,16 @@ Public Class ListenerTests
     End Sub
 
     <Fact>
-    Public Sub MultiPSKMessageWithAnUnknownLaterStationIsDroppedWhole()
+    Public Sub AMessageWithALaterLineThatGivesNoStationIsDroppedWhole()
         WhileListening(Sub(Window)
                            Send(MultiPSKSquitter() & Format(Now.ToUniversalTime(), "HH:mm:ss") & " UTC Gander (Canada) 10027.0 kHz" & vbCrLf)
-                           ' Messages are taken in turn, so once the next one is in the grid the first is done with.
-                           Send(PCHFDLSquitter())
-                           Assert.True(WaitFor(Function() StationRow("Riverhead")("Frequency1") IsNot DBNull.Value))
+                           Send(PCHFDLSquitter() & "-Active freqs (Hz) 5720 KHz  [ 1]" & vbCrLf)
+                           Send(PCHFDLSquitter() & "Reykjavik Active freqs (Hz) 5720 KHz  [ 1]" & vbCrLf)
+                           ' Messages are taken in turn, so once the next one is in the grid the others are done with.
+                           Send(DumphfdlSquitter(ReykjavikFrequencies:=""))
+                           Assert.True(WaitFor(Function() StationRow("Shannon")("Frequency1") IsNot DBNull.Value))
                            Assert.True(IsDBNull(StationRow("Reykjavik")("Frequency1")))
+                           Assert.True(IsDBNull(StationRow("Riverhead")("Frequency1")))
                            Assert.DoesNotContain("Reykjavik", LogFile("HFDLActiveFrequencies"))
                            Assert.DoesNotContain("Error 7", LogFile("HFDLActiveFrequencies_BadData"))
                            Assert.Equal(0, DatabaseRecords("Reykjavik", "5720").Rows.Count)
