@@ -129,6 +129,8 @@ Module UpdateDataTableModule
             For SquitterGroundStationDataCount = 0 To inSquitterData.GroundStationData.Length - 1
 
                 ErrorLineno = 2
+                ' A station reported with no frequency list changes nothing, as in the by-frequency table.
+                If inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length = 0 Then Continue For
 
                 Try
 

@@ -217,6 +217,16 @@ Public Class ListenerTests
     End Sub
 
     <Fact>
+    Public Sub AStationListedWithoutFrequenciesLeavesTheOthersStored()
+        WhileListening(Sub(Window)
+                           Send(DumphfdlSquitter().Replace("ID: Reykjavik" & vbLf & "   freqs line" & vbLf, "ID: Reykjavik" & vbLf))
+                           Assert.True(WaitFor(Function() StationRow("Shannon")("Frequency1") IsNot DBNull.Value))
+                           Assert.Equal(1, DatabaseRecords("Shannon", "8942").Rows.Count)
+                           Assert.DoesNotContain("Error 7", LogFile("HFDLActiveFrequencies_BadData"))
+                       End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DisplayByFrequencyHasOneRowPerStationAndFrequency()
         WhileListening(Sub(Window)
                            Send(DumphfdlSquitter())
