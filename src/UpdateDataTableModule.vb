@@ -129,7 +129,8 @@ Module UpdateDataTableModule
             For SquitterGroundStationDataCount = 0 To inSquitterData.GroundStationData.Length - 1
 
                 ErrorLineno = 2
-                ' A station reported with no frequency list changes nothing, as in the by-frequency table.
+                ' A station reported with no frequency list changes nothing, as in the by-frequency
+                ' table.
                 If inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length = 0 Then Continue For
 
                 Try
@@ -427,14 +428,14 @@ Module UpdateDataTableModule
                                                                                                 Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
                                                             )
                                                         End SyncLock
-                                                    ReDim Preserve ActiveFrequencyArray(0 To ActiveFrequencyArray.Length)
+                                                        ReDim Preserve ActiveFrequencyArray(0 To ActiveFrequencyArray.Length)
 
-                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).GroundStationName = inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName
-                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).ActivatedAt = inSquitterData.OriginatingDateTime
-                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).ActivatedBy = inSquitterData.OriginatingGroundStationName
-                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).Frequency = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount)
-                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).DeActivatedAt = Nothing
-                                                    ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).DeActivatedBy = ""
+                                                        ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).GroundStationName = inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName
+                                                        ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).ActivatedAt = inSquitterData.OriginatingDateTime
+                                                        ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).ActivatedBy = inSquitterData.OriginatingGroundStationName
+                                                        ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).Frequency = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount)
+                                                        ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).DeActivatedAt = Nothing
+                                                        ActiveFrequencyArray(ActiveFrequencyArray.Length - 1).DeActivatedBy = ""
                                                         ' Jumps past the lookup of the original received
                                                         ' date, because a frequency not in the stored list
                                                         ' has no earlier date to restore. Execution then
