@@ -173,6 +173,7 @@ Partial Public Class MainForm
           ActiveFrequencyDataGrid.Font = My.Settings.DataGridFont
           ActiveFrequencyDataGrid.DefaultCellStyle.Font = My.Settings.DataGridFont
           ActiveFrequencyDataGrid.ColumnHeadersDefaultCellStyle.Font = My.Settings.DataGridFont
+          ActiveFrequencyDataGrid.ColumnHeadersHeight = My.Settings.DataGridFont.Height + 9
           ActiveFrequencyDataGrid.GridColor = My.Settings.ColourLineColour
           ActiveFrequencyDataGrid.BackgroundColor = My.Settings.ColourBackgroundColour
           ActiveFrequencyDataGrid.ClearSelection()

@@ -33,6 +33,8 @@ Public Class OptionsTests
                            Forms.OptionsColoursFontsForm.TextColourTextBox.Font = New Font(FontFamily.GenericMonospace, 12)
                            Forms.OptionsColoursFontsForm.ColoursSaveButton.PerformClick()
                            Assert.Equal({12.0F, 12.0F}, {Window.ActiveFrequencyDataGrid.DefaultCellStyle.Font.Size, Window.ActiveFrequencyDataGrid.ColumnHeadersDefaultCellStyle.Font.Size})
+                           ' The header row grows with the larger font, so its captions still show.
+                           Assert.InRange(Window.ActiveFrequencyDataGrid.ColumnHeadersHeight, Window.ActiveFrequencyDataGrid.Rows(0).Height, Integer.MaxValue)
                        End Sub)
     End Sub
 
