@@ -300,6 +300,7 @@ Module HFDLSystemTableModule
                                         End If
                                         ReDim Preserve SystemTable(SystemTable.Length)
                                         SystemTable(SystemTable.Length - 1) = GroundStationId & ","
+                                        GroundStationFrequencies = ""
                                         ' The window covers the id line itself and the four lines
                                         ' after it. The name and frequencies for a station must
                                         ' fall inside those five lines.

@@ -48,6 +48,12 @@ Partial Public Class MainForm
         ' Lets the cleared label repaint before StartApplication runs on the UI thread.
         Application.DoEvents()
         StartApplication()
+        ' A failed check in StartApplication starts nothing, so Start and the settings it asks
+        ' for are offered again.
+        If Not RefreshActiveFrequencyDisplayTimer.Enabled Then
+            StartToolStripMenuItem.Enabled = True
+            ApplicationStatus = ApplicationStatusEnum.APPLICATIONSTATUSNOTHING
+        End If
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click

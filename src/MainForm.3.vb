@@ -31,7 +31,7 @@ Partial Public Class MainForm
 
       ActiveFrequencyDataGrid.Columns.Item("ReceivedSQAt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
-      For Count = 1 To 3
+      For Count = 1 To 4
         ActiveFrequencyDataGrid.Columns.Item("Frequency" & Count).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         ActiveFrequencyDataGrid.Columns.Item("ReceivedAt" & Count).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
       Next Count

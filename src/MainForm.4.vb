@@ -209,56 +209,59 @@ Partial Public Class MainForm
                         Dim RowNumber As Integer
                         Dim SystemTableEntry() As String = {}
 
-                        ' if ground station names need shortening
-                        If My.Settings.DisplayFullGroundStationNames = True Then
+                        ' The listener writes these rows under the same lock.
+                        SyncLock MainModule.SyncLocks.DatatableDataLock
+                            ' if ground station names need shortening
+                            If My.Settings.DisplayFullGroundStationNames = True Then
 
-                            ' in both tables (although we only display one of them)
-                            If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
-                                ' Only the table for the current display format is updated. A row
-                                ' with no matching SystemTable entry keeps its current display
-                                ' name.
-                                For Each DataRow In DisplayDataTableByGroundStation.Rows
+                                ' in both tables (although we only display one of them)
+                                If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                                    ' Only the table for the current display format is updated. A row
+                                    ' with no matching SystemTable entry keeps its current display
+                                    ' name.
+                                    For Each DataRow In DisplayDataTableByGroundStation.Rows
 
-                                    ' loop through the SystemTable to find the matching groundstation name and add the country name
-                                    For RowNumber = 0 To SystemTable.Length - 1
-                                        ' Each SystemTable entry needs at least three
-                                        ' comma-separated fields: field 1 is matched against
-                                        ' GroundStationName and field 2 is appended. For
-                                        ' "x,Name,Country" the display name becomes "Name,
-                                        ' Country".
-                                        SystemTableEntry = Split(SystemTable(RowNumber), ",")
-                                        If DataRow("GroundStationName") = SystemTableEntry(1) Then
-                                            DataRow("DisplayGroundStationName") = SystemTableEntry(1) + ", " + SystemTableEntry(2)
-                                            Exit For
-                                        End If
+                                        ' loop through the SystemTable to find the matching groundstation name and add the country name
+                                        For RowNumber = 0 To SystemTable.Length - 1
+                                            ' Each SystemTable entry needs at least three
+                                            ' comma-separated fields: field 1 is matched against
+                                            ' GroundStationName and field 2 is appended. For
+                                            ' "x,Name,Country" the display name becomes "Name,
+                                            ' Country".
+                                            SystemTableEntry = Split(SystemTable(RowNumber), ",")
+                                            If DataRow("GroundStationName") = SystemTableEntry(1) Then
+                                                DataRow("DisplayGroundStationName") = SystemTableEntry(1) + ", " + SystemTableEntry(2)
+                                                Exit For
+                                            End If
+                                        Next
                                     Next
-                                Next
-                            Else
-                                For Each DataRow In DisplayDataTableByFrequency.Rows
+                                Else
+                                    For Each DataRow In DisplayDataTableByFrequency.Rows
 
-                                    ' loop through the SystemTable to find the matching groundstation name and add the country name
-                                    For RowNumber = 0 To SystemTable.Length - 1
-                                        SystemTableEntry = Split(SystemTable(RowNumber), ",")
-                                        If DataRow("GroundStationName") = SystemTableEntry(1) Then
-                                            DataRow("DisplayGroundStationName") = SystemTableEntry(1) + ", " + SystemTableEntry(2)
-                                            Exit For
-                                        End If
+                                        ' loop through the SystemTable to find the matching groundstation name and add the country name
+                                        For RowNumber = 0 To SystemTable.Length - 1
+                                            SystemTableEntry = Split(SystemTable(RowNumber), ",")
+                                            If DataRow("GroundStationName") = SystemTableEntry(1) Then
+                                                DataRow("DisplayGroundStationName") = SystemTableEntry(1) + ", " + SystemTableEntry(2)
+                                                Exit For
+                                            End If
+                                        Next
                                     Next
-                                Next
-                            End If
-                        Else
-                            If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
-                                For Each DataRow In DisplayDataTableByGroundStation.Rows
-                                    ' Short names copy the plain GroundStationName back, which
-                                    ' removes any country added earlier.
-                                    DataRow("DisplayGroundStationName") = DataRow("GroundStationName")
-                                Next
+                                End If
                             Else
-                                For Each DataRow In DisplayDataTableByFrequency.Rows
-                                    DataRow("DisplayGroundStationName") = DataRow("GroundStationName")
-                                Next
+                                If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                                    For Each DataRow In DisplayDataTableByGroundStation.Rows
+                                        ' Short names copy the plain GroundStationName back, which
+                                        ' removes any country added earlier.
+                                        DataRow("DisplayGroundStationName") = DataRow("GroundStationName")
+                                    Next
+                                Else
+                                    For Each DataRow In DisplayDataTableByFrequency.Rows
+                                        DataRow("DisplayGroundStationName") = DataRow("GroundStationName")
+                                    Next
+                                End If
                             End If
-                        End If
+                        End SyncLock
 
                         ' update the grid look based on any colour/font changes
                         SyncLock MainModule.SyncLocks.DatatableDataLock
@@ -274,12 +277,12 @@ Partial Public Class MainForm
                         ' doesn't matter which of the variants (SQ or none) are used as they are today
                         ' Format received dates
                         Dim ReceivedFormat As String = ""
-                        ' Precedence is date-and-time, then day-and-time, then time. "dd/HH:mm"
+                        ' Precedence is date-and-time, then day-and-time, then time. "dd\/HH:mm"
                         ' shows day of month, a slash, then 24-hour time, e.g. 07/14:05.
                         If My.Settings.DataGridDisplayDateAndTime = True Then
                             ReceivedFormat = "yyyyMMdd HH:mm:ss"
                         ElseIf My.Settings.DataGridDisplayDayAndTime = True Then
-                            ReceivedFormat = "dd/HH:mm"
+                            ReceivedFormat = "dd\/HH:mm"
                         ElseIf My.Settings.DataGridDisplayTime = True Then
                             ReceivedFormat = "HH:mm"
                         Else
@@ -287,34 +290,37 @@ Partial Public Class MainForm
                             ' unchanged.
                             MsgBox("NO DATE FORMAT")
                         End If
-                        ' if display by ground station grid
-                        If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
-                            ' Display strings are rebuilt from the SORT* columns, never from
-                            ' themselves, so switching formats repeatedly does not compound. A
-                            ' null SORT value leaves its display column as it was.
-                            For Each MessagesRow In DisplayDataTableByGroundStation.Rows
-                                If MessagesRow("SORTReceivedSQAt") IsNot DBNull.Value Then
-                                    MessagesRow("ReceivedSQAt") = Format(MessagesRow("SORTReceivedSQAt"), ReceivedFormat)
-                                End If
-                                For i = 1 To 4
-                                    If MessagesRow("SORTReceivedAt" & i) IsNot DBNull.Value Then
-                                        MessagesRow("ReceivedAt" & i) = Format(MessagesRow("SORTReceivedAt" & i), ReceivedFormat)
+                        ' The listener writes these rows under the same lock.
+                        SyncLock MainModule.SyncLocks.DatatableDataLock
+                            ' if display by ground station grid
+                            If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                                ' Display strings are rebuilt from the SORT* columns, never from
+                                ' themselves, so switching formats repeatedly does not compound. A
+                                ' null SORT value leaves its display column as it was.
+                                For Each MessagesRow In DisplayDataTableByGroundStation.Rows
+                                    If MessagesRow("SORTReceivedSQAt") IsNot DBNull.Value Then
+                                        MessagesRow("ReceivedSQAt") = Format(MessagesRow("SORTReceivedSQAt"), ReceivedFormat)
                                     End If
+                                    For i = 1 To 4
+                                        If MessagesRow("SORTReceivedAt" & i) IsNot DBNull.Value Then
+                                            MessagesRow("ReceivedAt" & i) = Format(MessagesRow("SORTReceivedAt" & i), ReceivedFormat)
+                                        End If
+                                    Next
                                 Next
-                            Next
 
-                        Else
-                            For Each MessagesRow In DisplayDataTableByFrequency.Rows
-                                If MessagesRow("SORTReceivedSQAt") IsNot DBNull.Value Then
-                                    MessagesRow("ReceivedSQAt") = Format(MessagesRow("SORTReceivedSQAt"), ReceivedFormat)
-                                End If
-                                For i = 1 To 4
-                                    If MessagesRow("SORTReceivedAt" & i) IsNot DBNull.Value Then
-                                        MessagesRow("ReceivedAt" & i) = Format(MessagesRow("SORTReceivedAt" & i), ReceivedFormat)
+                            Else
+                                For Each MessagesRow In DisplayDataTableByFrequency.Rows
+                                    If MessagesRow("SORTReceivedSQAt") IsNot DBNull.Value Then
+                                        MessagesRow("ReceivedSQAt") = Format(MessagesRow("SORTReceivedSQAt"), ReceivedFormat)
                                     End If
+                                    For i = 1 To 4
+                                        If MessagesRow("SORTReceivedAt" & i) IsNot DBNull.Value Then
+                                            MessagesRow("ReceivedAt" & i) = Format(MessagesRow("SORTReceivedAt" & i), ReceivedFormat)
+                                        End If
+                                    Next
                                 Next
-                            Next
-                        End If
+                            End If
+                        End SyncLock
 
 
                         ' update the grid look based on any colour/font changes

@@ -77,7 +77,7 @@ Partial Public Class MainForm
 
                 ' Spreadsheet separator hint. The report pass recognises this exact text and
                 ' replaces it with a border.
-                CSVWriter.WriteLine("sep=\t")
+                CSVWriter.WriteLine(EXCELSEPARATOR)
                 CurrentLineLength = 0
 
                 CurrentLine = ""
@@ -123,7 +123,7 @@ Partial Public Class MainForm
 
                             CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(9)
 
-                            CurrentLineLength = Len(ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value)
+                            CurrentLineLength = Len(CType(ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value, String))
                             If DataGridColumns(DC).DisplayLength < CurrentLineLength Then DataGridColumns(DC).DisplayLength = CurrentLineLength
                         End If
 
@@ -190,7 +190,7 @@ Partial Public Class MainForm
                 DataGridHeaderLine = DataGridHeaderLine & "|"
 
                 ' Pads the sort description so its closing bar lines up with the border.
-                DataGridHeader = DataGridHeader & StrDup(Len(DataGridHeaderLine) - Len(DataGridHeader) - 1, " ")
+                DataGridHeader = DataGridHeader.PadRight(Len(DataGridHeaderLine) - 1)
                 DataGridHeader = DataGridHeader & "|"
 
 
@@ -227,9 +227,9 @@ Partial Public Class MainForm
                         ErrorDisplay.ProcessErrorMessage(True, "", True)
                     End Try
 
-                    ' The "sep=\t" line is not copied to the report. The check below writes it as
+                    ' The separator line is not copied to the report. The check below writes it as
                     ' the border under the header instead.
-                    If CSVLine <> "sep=\t" Then
+                    If CSVLine <> EXCELSEPARATOR Then
 
                         CurrentLine = ""
 
@@ -257,7 +257,7 @@ Partial Public Class MainForm
 
                     End If
 
-                    If CSVLine = "sep=\t" Then
+                    If CSVLine = EXCELSEPARATOR Then
                         DataGridFileWriter.WriteLine(DataGridHeaderLine)
                     End If
 

@@ -269,7 +269,10 @@ Partial Public Class MainForm
             End SyncLock
 
         Catch ex As Exception
-
+            ErrorDisplay.SetErrorMessage(ex.Message)
+            ErrorDisplay.SetErrorValues("")
+            ErrorDisplay.SetOriginatingCode("LoadMainForm")
+            ErrorDisplay.ProcessErrorMessage(True, "", True)
         End Try
     End Sub
 

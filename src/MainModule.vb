@@ -49,7 +49,7 @@ Public Module MainModule
     Public Const HFDLACTIVEFREQUENCIESDATABASEFILENAMESUFFIX As String = ".sqb"
     Public Const DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT As String = "DISPLAYDATAGRIDBYGROUNDSTATION"
     Public Const DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT As String = "DISPLAYDATAGRIDBYFREQUENCY"
-    Public Const EXCELSEPARATOR As String = "sep=\t"
+    Public Const EXCELSEPARATOR As String = "sep=" & vbTab
     Public Const SQLITEDLL As String = "System.Data.SQLite.dll"
 
     Public Const SQLITERETRYCTR As Integer = 30

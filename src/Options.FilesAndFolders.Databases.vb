@@ -129,7 +129,8 @@ Public Class OptionsFilesAndFoldersDatabasesForm
 
         Dim OpenHFDLActiveFrequenciesDatabaseDialog As New OpenFileDialog
 
-        HFDLActiveFrequenciesDatabaseFolder = 17
+        ' MyComputer has no file system path, so the dialog opens at its default location.
+        HFDLActiveFrequenciesDatabaseFolder = Environment.GetFolderPath(Environment.SpecialFolder.MyComputer)
         With OpenHFDLActiveFrequenciesDatabaseDialog
             .Title = "Select HFDL Active Frequencies Database"
             .InitialDirectory = HFDLActiveFrequenciesDatabaseFolder

@@ -133,6 +133,7 @@ Public Class OptionsColoursFontsForm
             MainModule.ErrorDisplay.ProcessErrorMessage(True, "", True)
 
         End Try
+        FontDlg.Dispose()
 
     End Sub
 
@@ -172,6 +173,7 @@ Public Class OptionsColoursFontsForm
             MainModule.ErrorDisplay.ProcessErrorMessage(True, "", True)
 
         End Try
+        ColDlg.Dispose()
 
     End Sub
 
@@ -428,6 +430,10 @@ Public Class OptionsColoursFontsForm
             BackgroundColourTextBox.BackColor = MainModule.DefaultDataGridBackgroundColour
             TextColourTextBox.ForeColor = MainModule.DefaultDataGridTextColour
             TextColourTextBox.BackColor = MainModule.DefaultDataGridBackgroundColour
+            ' The other samples show the text colour too, as Load sets them.
+            SelectedColourTextBox.ForeColor = MainModule.DefaultDataGridTextColour
+            HomeSquitterColourTextBox.ForeColor = MainModule.DefaultDataGridTextColour
+            GroundStationTimeoutColourTextBox.ForeColor = MainModule.DefaultDataGridTextColour
             SelectedColourTextBox.BackColor = MainModule.DefaultDataGridSelectedColour
             HomeSquitterColourTextBox.BackColor = MainModule.DefaultDataGridHomeSquitterColour
             GroundStationTimeoutColourTextBox.BackColor = MainModule.DefaultDataGridGroundStationTimeOutColour

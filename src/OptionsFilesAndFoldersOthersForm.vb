@@ -176,35 +176,42 @@ Public Class OptionsFilesAndFoldersOthersForm
                 HFDLSystemTableFilenameLabel.Text = "<<Not Assigned>>"
             End If
         End If
+        dlg1.Dispose()
 
     End Sub
     ''' <summary>
     ''' Returns True at the first line containing "Latitude " or "lat = ", matched case-sensitively.
-    ''' An empty file, or one without either text, returns False.
+    ''' An empty file, one without either text, or one that cannot be read returns False.
     ''' </summary>
     Private Function ValidSystemTableSelected(inFilename As String) As Boolean
         ' Function to test is a valid system table has been selected
 
-        Dim SystemTableFileReader As System.IO.StreamReader
-        ' Encoding.Default is the system ANSI code page.
-        SystemTableFileReader = New System.IO.StreamReader(inFilename, System.Text.Encoding.Default)
-        While SystemTableFileReader.EndOfStream = False
+        Dim SystemTableFileReader As System.IO.StreamReader = Nothing
+        Try
+            ' Encoding.Default is the system ANSI code page.
+            SystemTableFileReader = New System.IO.StreamReader(inFilename, System.Text.Encoding.Default)
+            While SystemTableFileReader.EndOfStream = False
 
-            Dim SystemTableLine As String = SystemTableFileReader.ReadLine
-            If InStr(SystemTableLine, "Latitude ") > 0 Then
-                'is a HFDL_Active_Frequencies or PC-HFDL system table
-                SystemTableFileReader.Close()
-                Return True
-            End If
-            If InStr(SystemTableLine, "lat = ") > 0 Then
-                ' is a system.conf located in the root directory of the dumphfdl folder
-                SystemTableFileReader.Close()
-                Return True
-            End If
+                Dim SystemTableLine As String = SystemTableFileReader.ReadLine
+                If InStr(SystemTableLine, "Latitude ") > 0 Then
+                    'is a HFDL_Active_Frequencies or PC-HFDL system table
+                    SystemTableFileReader.Close()
+                    Return True
+                End If
+                If InStr(SystemTableLine, "lat = ") > 0 Then
+                    ' is a system.conf located in the root directory of the dumphfdl folder
+                    SystemTableFileReader.Close()
+                    Return True
+                End If
 
-        End While
-        SystemTableFileReader.Close()
-        Return False
+            End While
+            SystemTableFileReader.Close()
+            Return False
+        Catch ex As Exception
+            ' A file that cannot be opened or read is not taken as a system table.
+            If SystemTableFileReader IsNot Nothing Then SystemTableFileReader.Close()
+            Return False
+        End Try
     End Function
 
 

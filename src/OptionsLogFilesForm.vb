@@ -116,7 +116,7 @@ Public Class OptionsLogFilesForm
         FolderBrowser.Description = "Point to Folder to contain output log files"
         FolderBrowser.ShowNewFolderButton = False
         FolderBrowser.RootFolder = Environment.SpecialFolder.Desktop
-        FolderBrowser.SelectedPath = CStr(Environment.SpecialFolder.MyComputer)
+        FolderBrowser.SelectedPath = Environment.GetFolderPath(Environment.SpecialFolder.MyComputer)
 
         If FolderBrowser.ShowDialog = Windows.Forms.DialogResult.OK Then
             LogFileFolderLabel.Text = FolderBrowser.SelectedPath

@@ -67,6 +67,7 @@ Public Class OptionsMiscellaneousSettingsForm
 
         ' Reset on each load so a reused instance does not report an earlier save.
         NewDateFormatRequired = False
+        NewDisplayFormatRequired = False
         RefreshRequired = False
         DisplayGroundStationNames = False
         ChangeDateColumns = False
@@ -163,10 +164,10 @@ Public Class OptionsMiscellaneousSettingsForm
     Private Sub MiscellaneousSettingsSaveButton_Click(sender As Object, e As EventArgs) Handles MiscellaneousSettingsSaveButton.Click
 
         If IsNumeric(InputPortNumberTextBox.Text) = True Then
-            If CInt(InputPortNumberTextBox.Text) > 0 Then
+            If CDbl(InputPortNumberTextBox.Text) > 0 AndAlso CDbl(InputPortNumberTextBox.Text) <= 65535 Then
                 My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)
             Else
-                MsgBox("Input Port Number must be greater than 0", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
+                MsgBox("Input Port Number must be from 1 to 65535", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
                 Exit Sub
             End If
             My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)

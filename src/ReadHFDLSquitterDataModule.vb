@@ -757,10 +757,10 @@ Module ReadHFDLSquitterDataModule
                         'PC-HFDL squitter time is UTC, so add with today's date
                         SquitterMessageTime = Date.ParseExact(Format(Now.ToUniversalTime, "yyyyMMdd") & " " & bytesReceivedString, "yyyyMMdd HH:mm:ss", CultureInfo.InvariantCulture)
 
-                        ' DateDiff counts hour boundaries crossed from the squitter time to
-                        ' now in UTC. A count above 23 moves the squitter back one day, and
-                        ' that is logged to the debug file.
-                        If DateDiff(DateInterval.Hour, SquitterMessageTime, Now.ToUniversalTime) > 23 Then
+                        ' DateDiff counts hour boundaries crossed from now in UTC to the squitter
+                        ' time. A squitter 23 or more hours ahead was sent before midnight, so it
+                        ' is moved back one day, and that is logged to the debug file.
+                        If DateDiff(DateInterval.Hour, Now.ToUniversalTime, SquitterMessageTime) >= 23 Then
                             'reading data from PC-HFDL, the squitter time is UTC, so we should not get many messages logged here.
                             SquitterMessageTime = DateAdd(DateInterval.Day, -1, SquitterMessageTime)
                             SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock

@@ -107,12 +107,12 @@ Module UpdateDataTableModule
 
         DateFormat = ""
         ' The first setting that is on wins: date and time, then day and time, then time alone.
-        ' With none set, nothing is merged for this squitter. In these patterns "/" and ":" are
-        ' replaced by the current culture's separators.
+        ' With none set, nothing is merged for this squitter. In these patterns ":" is replaced
+        ' by the current culture's time separator; the escaped "/" stays a slash.
         If My.Settings.DataGridDisplayDateAndTime Then
             DateFormat = "yyyyMMdd HH:mm:ss"
         ElseIf My.Settings.DataGridDisplayDayAndTime Then
-            DateFormat = "dd/HH:mm"
+            DateFormat = "dd\/HH:mm"
         ElseIf My.Settings.DataGridDisplayTime Then
             DateFormat = "HH:mm"
         Else
@@ -219,7 +219,7 @@ Module UpdateDataTableModule
                                     If ActiveFrequencyRows(0)("HomeSquitter") Then
                                         If inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName = inSquitterData.OriginatingGroundStationName Then
                                             For DataCount = 0 To FrequencyList.Length - 1
-                                                If InStr(FeedFrequencies, FrequencyList(DataCount)) = 0 Then
+                                                If InStr("," & FeedFrequencies & ",", "," & FrequencyList(DataCount) & ",") = 0 Then
                                                     SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                         WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " DeActivated," &
                                                                                             inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
@@ -238,7 +238,7 @@ Module UpdateDataTableModule
                                     Else
                                         ErrorLineno = 12
                                         For DataCount = 0 To FrequencyList.Length - 1
-                                            If InStr(FeedFrequencies, FrequencyList(DataCount)) = 0 Then
+                                            If InStr("," & FeedFrequencies & ",", "," & FrequencyList(DataCount) & ",") = 0 Then
                                                 SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                     WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " DeActivated," &
                                                                                         inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
@@ -283,7 +283,7 @@ Module UpdateDataTableModule
                                         ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = CInt(inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount))
                                         If Len(FeedFrequencyData) > 0 Then
                                             ErrorLineno = 18
-                                            If InStr(FeedFrequencyData, inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount)) = 0 Then
+                                            If InStr("," & FeedFrequencyData & ",", "," & inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & ",") = 0 Then
                                                 '
                                                 ' This frequency has not already been received from the same ground station
                                                 '
@@ -415,7 +415,7 @@ Module UpdateDataTableModule
                                                 '
                                                 ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = CInt(inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount))
                                                 If Len(FeedFrequencyData) > 0 Then
-                                                    If InStr(FeedFrequencyData, inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount)) = 0 Then
+                                                    If InStr("," & FeedFrequencyData & ",", "," & inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & ",") = 0 Then
                                                         '
                                                         ' This frequency has not already been received from the same ground station
                                                         '
@@ -637,7 +637,7 @@ SkipFrequency:
         If My.Settings.DataGridDisplayDateAndTime Then
             DateFormat = "yyyyMMdd HH:mm:ss"
         ElseIf My.Settings.DataGridDisplayDayAndTime Then
-            DateFormat = "dd/HH:mm"
+            DateFormat = "dd\/HH:mm"
         ElseIf My.Settings.DataGridDisplayTime Then
             DateFormat = "HH:mm"
         Else
@@ -733,7 +733,7 @@ SkipFrequency:
                                 '
                                 ' Address current Squitter Data from originating Groundstation
                                 '
-                                If InStr(GroundStationFrequencyName, GroundStationFrequencyList(GroundStationFrequencyCount).Frequency) = 0 Then
+                                If InStr("," & GroundStationFrequencyName, "," & GroundStationFrequencyList(GroundStationFrequencyCount).Frequency & ",") = 0 Then
                                     '
                                     ' The squitters groundstation frequency is not already in the data table !!!
                                     '
@@ -847,7 +847,7 @@ SkipFrequency:
                                 ' Frequencies another station reports are added as rows that are
                                 ' not HomeSquitter.
                                 If Not FrequencyFound Then
-                                    If InStr(GroundStationFrequencyName, GroundStationFrequencyList(GroundStationFrequencyCount).Frequency) = 0 Then
+                                    If InStr("," & GroundStationFrequencyName, "," & GroundStationFrequencyList(GroundStationFrequencyCount).Frequency & ",") = 0 Then
                                         '
                                         ' The squitters groundstation frequency is not already in the data table !!!
                                         '
@@ -1040,7 +1040,7 @@ SkipFrequency:
                     If ActiveFrequencyRows.Length > 0 Then
                         For ActiveFrequencyRowCount = 0 To ActiveFrequencyRows.Length - 1
                             If Not ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") Is DBNull.Value Then
-                                If InStr(SquitterFrequencyList, ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1")) = 0 Then
+                                If InStr("," & SquitterFrequencyList, "," & ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & ",") = 0 Then
                                     ' The originating station's own list is authoritative, so any
                                     ' of its rows missing from the squitter are deactivated even
                                     ' when marked HomeSquitter. A report from another station can
@@ -1052,7 +1052,7 @@ SkipFrequency:
                                         ' already deactivated in this call so each is logged and
                                         ' written to the database once. It also feeds the row
                                         ' deletion below.
-                                        If InStr(GroundStationFrequencyListString, ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1")) = 0 Then
+                                        If InStr("," & GroundStationFrequencyListString, "," & ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & ",") = 0 Then
                                             GroundStationFrequencyListString = GroundStationFrequencyListString & ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & ","
                                             SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                 WriteToHFDLActiveFrequenciesLogFile(.OriginatingGroundStationName & " DeActivated," & .GroundStationName & "," &
@@ -1066,7 +1066,7 @@ SkipFrequency:
                                             End SyncLock
                                         End If
                                     ElseIf Not ActiveFrequencyRows(ActiveFrequencyRowCount)("HomeSquitter") Then
-                                        If InStr(GroundStationFrequencyListString, ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1")) = 0 Then
+                                        If InStr("," & GroundStationFrequencyListString, "," & ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & ",") = 0 Then
                                             GroundStationFrequencyListString = GroundStationFrequencyListString & ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & ","
                                             SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                 WriteToHFDLActiveFrequenciesLogFile(.OriginatingGroundStationName & " DeActivated," & .GroundStationName & "," &

@@ -10,7 +10,7 @@ Public Class ValidateDataClass
     Public Function ModeSIsValid(inModeS As String) As Boolean
 
         ' Requires exactly six uppercase hex digits: "4CA1F2" passes, lowercase "4ca1f2" fails.
-        If Len(inModeS) = 6 And System.Text.RegularExpressions.Regex.IsMatch(inModeS, "^[A-F0-9]*$") Then
+        If Len(inModeS) = 6 And System.Text.RegularExpressions.Regex.IsMatch(inModeS, "^[A-F0-9]*\z") Then
             ModeSIsValid = True
         Else
             ModeSIsValid = False

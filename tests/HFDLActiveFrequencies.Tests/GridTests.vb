@@ -105,7 +105,7 @@ Public Class GridTests
                            ClickHeader(Window, "HFDLGndStnId")
                            Window.SaveDataGridToolStripMenuItem.PerformClick()
                            Dim Csv = File.ReadAllLines(Directory.GetFiles(LogFolder, "HFDLActiveFrequencies_SavedDataGrid_*.csv").Single)
-                           Assert.Equal("sep=\t", Csv(0))
+                           Assert.Equal("sep=" & vbTab, Csv(0))
                            Assert.Equal(String.Join(vbTab, "Received Sqtr", "HFDL Id", "Gnd Station", "Freq", "Freq", "Freq", "Freq", "Status"), Csv(1))
                            Assert.Equal(5, Csv.Length)
                            Dim Report = File.ReadAllLines(Directory.GetFiles(LogFolder, "HFDLActiveFrequencies_SavedDataGrid_*.log").Single)
@@ -114,6 +114,16 @@ Public Class GridTests
                            Assert.Equal("| Sorted Column = 'HFDL Id' Descending", Report(1).TrimEnd("|"c, " "c))
                            Assert.Equal(New String("-"c, Report(3).Length - 2), Report(0).Trim("|"c))
                            Assert.Equal("Data Grid saved", Window.StatusToolStripLabel.Text)
+                           ' With one narrow column shown, the sort caption is longer than the border and is written whole.
+                           For Each Saved In Directory.GetFiles(LogFolder, "HFDLActiveFrequencies_SavedDataGrid_*")
+                               File.Delete(Saved)
+                           Next
+                           For Each Column As DataGridViewColumn In Window.ActiveFrequencyDataGrid.Columns
+                               Column.Visible = Column.Name = "Frequency1"
+                           Next
+                           Window.SaveDataGridToolStripMenuItem.PerformClick()
+                           Report = File.ReadAllLines(Directory.GetFiles(LogFolder, "HFDLActiveFrequencies_SavedDataGrid_*.log").Single)
+                           Assert.Equal({"|-----|", "| Sorted Column = 'HFDL Id' Descending|", "|-----|", "|Freq |"}, Report.Take(4))
                        End Sub)
     End Sub
 

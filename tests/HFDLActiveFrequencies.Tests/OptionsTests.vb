@@ -67,6 +67,10 @@ Public Class OptionsTests
                            Assert.True(CBool(Invoke(Dialog, "ValidSystemTableSelected", Settings.HFDLSystemTableFilename)))
                            Assert.True(CBool(Invoke(Dialog, "ValidSystemTableSelected", PCHFDLTable)))
                            Assert.False(CBool(Invoke(Dialog, "ValidSystemTableSelected", NotATable)))
+                           ' A file that another program holds locked is refused, not a crash of the dialog.
+                           Using Locked As New FileStream(PCHFDLTable, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                               Assert.False(CBool(Invoke(Dialog, "ValidSystemTableSelected", PCHFDLTable)))
+                           End Using
                            Dialog.Dispose()
                        End Sub)
     End Sub
