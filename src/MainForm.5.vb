@@ -189,7 +189,8 @@ Partial Public Class MainForm
                 DataGridHeaderLine = DataGridHeaderLine & StrDup(TotalLineLength + DataGridColumns.Length - 1, "-")
                 DataGridHeaderLine = DataGridHeaderLine & "|"
 
-                ' Pads the sort description so its closing bar lines up with the border.
+                ' Pads the sort description so its closing bar lines up with the border; a longer one
+                ' is left whole.
                 DataGridHeader = DataGridHeader.PadRight(Len(DataGridHeaderLine) - 1)
                 DataGridHeader = DataGridHeader & "|"
 

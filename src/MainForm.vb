@@ -269,8 +269,9 @@ Partial Public Class MainForm
             End SyncLock
 
         Catch ex As Exception
+            Dim TempString As String = ""
             ErrorDisplay.SetErrorMessage(ex.Message)
-            ErrorDisplay.SetErrorValues("")
+            ErrorDisplay.SetErrorValues(TempString)
             ErrorDisplay.SetOriginatingCode("LoadMainForm")
             ErrorDisplay.ProcessErrorMessage(True, "", True)
         End Try
