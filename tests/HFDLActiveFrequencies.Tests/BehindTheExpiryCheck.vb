@@ -194,8 +194,8 @@ Friend Module BehindTheExpiryCheck
                If(ReykjavikFrequencies = "", "", "  ID: Reykjavik" & vbLf & "   freqs line" & vbLf & "   Frequencies in use: " & ReykjavikFrequencies & " kHz" & vbLf) & " end" & vbLf
     End Function
 
-    Friend Function PCHFDLSquitter() As String
-        Return "AVALHEADER,PC-HFDL" & vbCrLf & Format(Now.ToUniversalTime(), "ddd MMM dd HH:mm:ss") & " UTC  DB = 51  GND Shannon" & vbCrLf &
+    Friend Function PCHFDLSquitter(Optional MinutesAgo As Integer = 0) As String
+        Return "AVALHEADER,PC-HFDL" & vbCrLf & Format(Now.ToUniversalTime().AddMinutes(-MinutesAgo), "ddd MMM dd HH:mm:ss") & " UTC  DB = 51  GND Shannon" & vbCrLf &
                "Shannon-Active freqs (Hz) 8942 KHz 11384 KHz  [ 2]" & vbCrLf & "Riverhead-Active freqs (Hz) 8843 KHz  [ 1]" & vbCrLf
     End Function
 

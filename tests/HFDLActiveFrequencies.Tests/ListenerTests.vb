@@ -70,10 +70,14 @@ Public Class ListenerTests
     <Fact>
     Public Sub PCHFDLSquitterReachesGridLogsAndDatabase()
         WhileListening(Sub(Window)
-                           Send(PCHFDLSquitter())
+                           ' The time has no date: sent two minutes ago, it is dated the day before when the run is
+                           ' just after midnight UTC, as .ci/run makes it once.
+                           Dim SentAt = Now.ToUniversalTime().AddMinutes(-2)
+                           Send(PCHFDLSquitter(MinutesAgo:=2))
                            Assert.True(WaitFor(Function() StationRow("Riverhead")("Frequency1") IsNot DBNull.Value))
                            Assert.Equal(8843, StationRow("Riverhead")("Frequency1"))
                            Assert.Equal("Squitter", StationRow("Shannon")("Status"))
+                           Assert.Contains("Shannon," & Format(SentAt, "yyyyMMdd "), LogFile("HFDLReceivedFrequencies"))
                            Assert.Contains(",Riverhead,8843", LogFile("HFDLReceivedFrequencies"))
                            Assert.Contains("Shannon Activated,Riverhead,8843,", LogFile("HFDLActiveFrequencies"))
                            Assert.Equal(1, DatabaseRecords("Riverhead", "8843").Rows.Count)
