@@ -164,7 +164,7 @@ Public Class OptionsMiscellaneousSettingsForm
     Private Sub MiscellaneousSettingsSaveButton_Click(sender As Object, e As EventArgs) Handles MiscellaneousSettingsSaveButton.Click
 
         If IsNumeric(InputPortNumberTextBox.Text) = True Then
-            If CDbl(InputPortNumberTextBox.Text) > 0 AndAlso CDbl(InputPortNumberTextBox.Text) <= 65535 Then
+            If Math.Round(CDbl(InputPortNumberTextBox.Text)) > 0 AndAlso Math.Round(CDbl(InputPortNumberTextBox.Text)) <= 65535 Then
                 My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)
             Else
                 MsgBox("Input Port Number must be from 1 to 65535", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
