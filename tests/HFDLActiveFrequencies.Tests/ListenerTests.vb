@@ -70,8 +70,8 @@ Public Class ListenerTests
     <Fact>
     Public Sub PCHFDLSquitterReachesGridLogsAndDatabase()
         WhileListening(Sub(Window)
-                           ' The time has no date: sent two minutes ago, it is dated the day before when the run is
-                           ' just after midnight UTC, as .ci/run makes it once.
+                           ' A PC-HFDL time has no date. Sent two minutes ago, the squitter keeps the date of then, the
+                           ' day before when .ci/run runs this test again just after UTC midnight.
                            Dim SentAt = Now.ToUniversalTime().AddMinutes(-2)
                            Send(PCHFDLSquitter(MinutesAgo:=2))
                            Assert.True(WaitFor(Function() StationRow("Riverhead")("Frequency1") IsNot DBNull.Value))
