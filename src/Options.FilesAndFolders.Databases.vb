@@ -139,10 +139,12 @@ Public Class OptionsFilesAndFoldersDatabasesForm
             .RestoreDirectory = True
             If .ShowDialog() = DialogResult.OK Then
                 HFDLActiveFrequenciesDatabaseFilenameLabel.Text = .FileName
+                .Dispose()
                 ' Leaving here skips the warning and the reset below.
                 Exit Sub
             End If
         End With
+        OpenHFDLActiveFrequenciesDatabaseDialog.Dispose()
 
         MsgBox("HFDL Active Frequencies Database sqb file not selected",
                vbExclamation,

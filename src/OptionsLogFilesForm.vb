@@ -130,6 +130,7 @@ Public Class OptionsLogFilesForm
                 LogFileFolderLabel.Text = "<<Not Assigned>>"
             End If
         End If
+        FolderBrowser.Dispose()
     End Sub
 
 
