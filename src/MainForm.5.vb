@@ -270,6 +270,11 @@ Partial Public Class MainForm
                 CSVReader.Close()
 
             Catch ex As Exception
+                ' What was written so far is kept, and the files are released before the error is
+                ' shown.
+                If CSVWriter IsNot Nothing Then CSVWriter.Close()
+                If DataGridFileWriter IsNot Nothing Then DataGridFileWriter.Close()
+                If CSVReader IsNot Nothing Then CSVReader.Close()
                 Dim ErrStr As String = ""
                 ErrorDisplay.SetErrorMessage(ex.Message)
                 ErrorDisplay.SetErrorValues(ErrStr)

@@ -89,6 +89,7 @@ Module ReadHFDLSquitterDataModule
     Public Sub MonitorHFDLActiveFrequenciesData()
         Dim InBytes() As Byte = {}
         Dim InString As String = ""
+        Dim CurrentPort As UdpClient = Nothing
 
         Try
 
@@ -96,7 +97,7 @@ Module ReadHFDLSquitterDataModule
 
             ' The port in CurrentEndPoint does not filter senders. Receive overwrites the
             ' endpoint with the sender of each datagram.
-            Dim CurrentPort As New UdpClient(My.Settings.InputPortNumber) 'The port number is going to be different for PC-HFDL, MultiPSK and Dumphfdl
+            CurrentPort = New UdpClient(My.Settings.InputPortNumber) 'The port number is going to be different for PC-HFDL, MultiPSK and Dumphfdl
             Dim CurrentEndPoint As New IPEndPoint(IPAddress.Any, My.Settings.InputPortNumber)
 
             While Not MainModule.ReadHFDLActiveFrequenciesDataBackgroundWorker.CancellationPending
@@ -146,6 +147,8 @@ Module ReadHFDLSquitterDataModule
             CurrentPort.Close()
 
         Catch ex As Exception
+            ' The input port is released before the error is shown.
+            If CurrentPort IsNot Nothing Then CurrentPort.Close()
             Dim ErrorValues As String = ""
             ' UBound is -1 if the failure happens before any datagram has been received.
             ErrorValues = "UBound(inBytes)|" & UBound(InBytes)

@@ -310,6 +310,10 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                     End SyncLock
                 End If
             Catch ex As Exception
+                ' The command and the connection are released before the error is shown, so the
+                ' database file is not held while the message waits.
+                cmd.Dispose()
+                sqlconnection1.Dispose()
                 Dim ErrorValues As String = ""
                 ErrorDisplay.SetErrorMessage(ex.Message)
                 ErrorDisplay.SetErrorValues(ErrorValues)
