@@ -53,7 +53,7 @@ Public Class ConfigurationFileClass
         ' lines, are dropped. Section headers are kept so ReadSectionFromArray can find them.
         While Not sr.EndOfStream : inline = Trim(sr.ReadLine())
 
-            If Left(inline, 1) = ";" Or Left(inline, 1) = " " Or Left(inline, 1) = Chr(9) Then
+            If Left(inline, 1) = ";" Or Left(inline, 1) = " " Or Left(inline, 1) = Chr(TAB) Then
 
             ElseIf Len(inline) > 0 Then
 

@@ -31,7 +31,7 @@ Partial Public Class MainForm
 
       ActiveFrequencyDataGrid.Columns.Item("ReceivedSQAt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
-      For Count = 1 To 4
+      For Count = 1 To MAXNUMBEROFFREQUENCIES
         ActiveFrequencyDataGrid.Columns.Item("Frequency" & Count).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         ActiveFrequencyDataGrid.Columns.Item("ReceivedAt" & Count).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
       Next Count
@@ -55,7 +55,7 @@ Partial Public Class MainForm
       ' This runs after the widths are restored, so the hiding wins over DisplayAllColumns.
       ' Columns Frequency4 and ReceivedAt4 must exist.
       If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYFREQUENCY" Then
-        For Count = 2 To 4
+        For Count = 2 To MAXNUMBEROFFREQUENCIES
           ActiveFrequencyDataGrid.Columns.Item("Frequency" & Count).Visible = False
           ActiveFrequencyDataGrid.Columns.Item("ReceivedAt" & Count).Visible = False
         Next Count
@@ -255,7 +255,7 @@ Partial Public Class MainForm
       If DebugOtherEventsProcessTime = True Then
         SyncLock SyncLocks.WriteToDebugDataFileDatalock
           Dim ProcessFunction As String = "RefreshActiveFrequencyDisplay process time"
-          WriteToDebugOutputFile(ProcessFunction.PadRight(50) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartProcessTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+          WriteToDebugOutputFile(ProcessFunction.PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartProcessTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
         End SyncLock
       End If
 
@@ -320,10 +320,10 @@ Partial Public Class MainForm
 
         Case 99
           Try
-            ' UserState holds at least three fields separated by Chr(30): the body, the table name
+            ' UserState holds at least three fields separated by Chr(RS): the body, the table name
             ' and extra text. Fewer fields throw and are reported, and the alert is still shown
             ' below.
-            Dim MessageLines() = Split(CStr(e.UserState), Chr(30))
+            Dim MessageLines() = Split(CStr(e.UserState), Chr(RS))
 
             My.Forms.AlertForm.AlertLabel.Text = "*** POSSIBLE NEW SYSTEM TABLE " & MessageLines(1) & " Also check 'BadData' file ***"
             My.Forms.AlertForm.AlertRichTextBox.Text = MessageLines(0) & vbNewLine & vbNewLine & MessageLines(2)

@@ -301,7 +301,7 @@ Partial Public Class MainForm
                                     If MessagesRow("SORTReceivedSQAt") IsNot DBNull.Value Then
                                         MessagesRow("ReceivedSQAt") = Format(MessagesRow("SORTReceivedSQAt"), ReceivedFormat)
                                     End If
-                                    For i = 1 To 4
+                                    For i = 1 To MAXNUMBEROFFREQUENCIES
                                         If MessagesRow("SORTReceivedAt" & i) IsNot DBNull.Value Then
                                             MessagesRow("ReceivedAt" & i) = Format(MessagesRow("SORTReceivedAt" & i), ReceivedFormat)
                                         End If
@@ -313,7 +313,7 @@ Partial Public Class MainForm
                                     If MessagesRow("SORTReceivedSQAt") IsNot DBNull.Value Then
                                         MessagesRow("ReceivedSQAt") = Format(MessagesRow("SORTReceivedSQAt"), ReceivedFormat)
                                     End If
-                                    For i = 1 To 4
+                                    For i = 1 To MAXNUMBEROFFREQUENCIES
                                         If MessagesRow("SORTReceivedAt" & i) IsNot DBNull.Value Then
                                             MessagesRow("ReceivedAt" & i) = Format(MessagesRow("SORTReceivedAt" & i), ReceivedFormat)
                                         End If

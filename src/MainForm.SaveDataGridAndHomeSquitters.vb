@@ -105,14 +105,14 @@ Partial Public Class MainForm
 
                         ElseIf Strings.Left(DataGridColumns(DC).ColumnName, 4) = "Freq" Then
 
-                            CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(9)
+                            CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(TAB)
 
                             CurrentLineLength = Len(CType(ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value, String))
                             If DataGridColumns(DC).DisplayLength < CurrentLineLength Then DataGridColumns(DC).DisplayLength = CurrentLineLength
 
                         ElseIf Strings.Left(DataGridColumns(DC).ColumnName, 4) = "SORT" Then
 
-                            CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(9)
+                            CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(TAB)
 
                             ' SORT columns always reserve 19 characters, whatever their content
                             ' length.
@@ -121,7 +121,7 @@ Partial Public Class MainForm
 
                         Else
 
-                            CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(9)
+                            CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(TAB)
 
                             CurrentLineLength = Len(CType(ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value, String))
                             If DataGridColumns(DC).DisplayLength < CurrentLineLength Then DataGridColumns(DC).DisplayLength = CurrentLineLength
@@ -140,7 +140,7 @@ Partial Public Class MainForm
 
                 If DebugOtherEventsProcessTime Then
                     SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                        WriteToDebugOutputFile("SavedDataGridContents csv".PadRight(50) & BeginTimeSpanWAS.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                        WriteToDebugOutputFile("SavedDataGridContents csv".PadRight(DEBUGPADDINGLENGTH) & BeginTimeSpanWAS.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                     End SyncLock
                 End If
 
@@ -291,7 +291,7 @@ Partial Public Class MainForm
 
         If DebugOtherEventsProcessTime Then
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                WriteToDebugOutputFile("SavedDataGridContents txt".PadRight(50) & BeginTimeSpanWAS.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("SavedDataGridContents txt".PadRight(DEBUGPADDINGLENGTH) & BeginTimeSpanWAS.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End SyncLock
         End If
 
@@ -402,7 +402,7 @@ Partial Public Class MainForm
                             ChangeMade = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(50) & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                             End SyncLock
                         End If
                     End If
@@ -438,7 +438,7 @@ Partial Public Class MainForm
                             ChangeMade = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(50) & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                             End SyncLock
                         End If
                     End If

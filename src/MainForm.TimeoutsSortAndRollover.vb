@@ -86,7 +86,7 @@ Partial Public Class MainForm
                             DataChanged = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(GroundStationRow("GroundStationName") & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(50) & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(GroundStationRow("GroundStationName") & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                                 ' Skips the reset below so the row stays timed out. Leaving the
                                 ' SyncLock block this way still releases the lock.
                                 Continue For
@@ -177,7 +177,7 @@ Partial Public Class MainForm
                             DataChanged = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(FrequencyRow("GroundStationName") & " frequency " & CStr(FrequencyRow("Frequency1")) & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(50) & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(FrequencyRow("GroundStationName") & " frequency " & CStr(FrequencyRow("Frequency1")) & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                                 Continue For
                             End SyncLock
 

@@ -320,12 +320,12 @@ Partial Public Class MainForm
 
         ' A timeout of 0 is treated as unset and replaced with 5. The same applies below with 10.
         If My.Settings.HomeSquitterTimeout = 0 Then
-            My.Settings.HomeSquitterTimeout = 5
+            My.Settings.HomeSquitterTimeout = DEFAULTHOMESQUITTERTIMEOUT
             My.Settings.Save()
         End If
 
         If My.Settings.GroundStationTimeout = 0 Then
-            My.Settings.GroundStationTimeout = 10
+            My.Settings.GroundStationTimeout = DEFAULTGROUNDSTATIONTIMEOUT
             My.Settings.Save()
         End If
 

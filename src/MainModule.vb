@@ -303,10 +303,10 @@ Public Module MainModule
             ActiveFrequencyArray(ColumnCtr).DefaultWidth = 100
 
             ColumnCtr += 1
-            ' A bound of 3 gives Frequency1 to Frequency4, matching MAXNUMBEROFFREQUENCIES = 4.
-            ' PopulateGroundStationNamesIntoActiveFrequencyDataTable builds those column names
-            ' from MAXNUMBEROFFREQUENCIES, so the two must change together.
-            For ctr As Integer = 0 To 3
+            ' Gives Frequency1 to Frequency4, the column names that
+            ' PopulateGroundStationNamesIntoActiveFrequencyDataTable also builds from
+            ' MAXNUMBEROFFREQUENCIES.
+            For ctr As Integer = 0 To MAXNUMBEROFFREQUENCIES - 1
 
                 ActiveFrequencyArray(ColumnCtr).ColumnName = "Frequency" & ctr + 1
                 ActiveFrequencyArray(ColumnCtr).ColumnText = "Freq"

@@ -57,7 +57,7 @@ Module ReadHFDLSquitterDataModule
 
     ''' <summary>
     ''' Holds the MultiPSK header fields in the order ExtractAVALMUFHeader reads them,
-    ''' ChrW(31)-separated positions 0 to 9.
+    ''' ChrW(US)-separated positions 0 to 9.
     ''' </summary>
     Public Structure AVALHeaderStructure
         Public AVALText As String
@@ -213,12 +213,12 @@ Module ReadHFDLSquitterDataModule
             inMessageWithCRLF = inMessage
             ' CRLF must go before lone CR and LF. Replacing CR or LF first would turn every
             ' CRLF into two separators and leave an empty element between them.
-            inMessage = Replace(inMessage, vbCrLf, ChrW(31))
-            inMessage = Replace(inMessage, vbCr, ChrW(31))
-            inMessage = Replace(inMessage, vbLf, ChrW(31))
+            inMessage = Replace(inMessage, vbCrLf, ChrW(US))
+            inMessage = Replace(inMessage, vbCr, ChrW(US))
+            inMessage = Replace(inMessage, vbLf, ChrW(US))
 
             ' Each element is one line. Blank lines become empty elements.
-            SplitArray = Split(inMessage, ChrW(31))
+            SplitArray = Split(inMessage, ChrW(US))
 
             ' Only the first line containing "System table version: " is read. Every branch
             ' ends with Exit For.
@@ -470,12 +470,12 @@ Module ReadHFDLSquitterDataModule
                 ReceivedString = "ProcessDumphfdlMessage elapsed process time"
                 ' "#####0.00" padded to 10 columns aligns the figures. For example, 12.5 ms is
                 ' written as "     12.50".
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(50) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
 
                 ' Total time minus the datatable time is the time spent parsing and logging.
                 ProcessMessageElapsedTime = ProcessMessageElapsedTime - SquitterDataPopulateDatatableElapsedTime
                 ReceivedString = "ProcessDumphfdlMessage process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(50) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End SyncLock
         End If
     End Sub
@@ -720,7 +720,7 @@ Module ReadHFDLSquitterDataModule
             'all occurrences of CRLF, CR and LF with the separator character.
             '
             Try
-                SplitArray = Split(inMessage, ChrW(29))
+                SplitArray = Split(inMessage, ChrW(GS))
             Catch ex As Exception
                 If LogBadDataPCHFDL Then
                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
@@ -731,10 +731,10 @@ Module ReadHFDLSquitterDataModule
             End Try
             ' This uses the same replacement order as dumphfdl, so CR-only line folds and CRLF
             ' pairs each become a single separator.
-            inMessage = Replace(inMessage, vbCrLf, ChrW(31))
-            inMessage = Replace(inMessage, vbCr, ChrW(31))
-            inMessage = Replace(inMessage, vbLf, ChrW(31))
-            SplitArray = Split(inMessage, ChrW(31))
+            inMessage = Replace(inMessage, vbCrLf, ChrW(US))
+            inMessage = Replace(inMessage, vbCr, ChrW(US))
+            inMessage = Replace(inMessage, vbLf, ChrW(US))
+            SplitArray = Split(inMessage, ChrW(US))
 
             ' Starting at 1 means the first line is never examined for a time, a version or a
             ' frequency list.
@@ -912,10 +912,10 @@ Module ReadHFDLSquitterDataModule
         If DebugOtherEventsProcessTime Then
             SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock
                 ReceivedString = "ProcessPC-HFDLMessage elapsed process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(50) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                 ProcessMessageElapsedTime = ProcessMessageElapsedTime - SquitterDataPopulateDatatableElapsedTime
                 ReceivedString = "ProcessPC-HFDLMessage process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(50) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End SyncLock
         End If
     End Sub
@@ -1059,7 +1059,7 @@ Module ReadHFDLSquitterDataModule
     End Sub
 
     Private Sub ProcessMultiPSKMessage(inMessage As String)
-        ' Parses one MultiPSK datagram. ChrW(29) separates the AVALMUFHEADER group from the
+        ' Parses one MultiPSK datagram. ChrW(GS) separates the AVALMUFHEADER group from the
         ' squitter text. There is no outer Try here, so an exception not caught below reaches
         ' the catch in MonitorHFDLActiveFrequenciesData, which ends the receive loop.
         Dim DumpHFDLReceiveMessage As String = ""
@@ -1097,14 +1097,14 @@ Module ReadHFDLSquitterDataModule
         inMessageWithCRLF = inMessage
 
         ' CRLF is replaced before lone CR and LF; the reverse order would turn each CRLF into
-        ' two separators. ExtractAVALMUFHeader splits on ChrW(31), so header fields that
+        ' two separators. ExtractAVALMUFHeader splits on ChrW(US), so header fields that
         ' arrive on separate lines are also separated correctly after this step.
-        inMessage = Replace(inMessage, vbCrLf, ChrW(31))
-        inMessage = Replace(inMessage, vbCr, ChrW(31))
-        inMessage = Replace(inMessage, vbLf, ChrW(31))
+        inMessage = Replace(inMessage, vbCrLf, ChrW(US))
+        inMessage = Replace(inMessage, vbCr, ChrW(US))
+        inMessage = Replace(inMessage, vbLf, ChrW(US))
 
         'Split up the received message into array columns
-        SplitArray = Split(inMessage, ChrW(29))               'split into an array where the AVAL header is one element and the squitter data another
+        SplitArray = Split(inMessage, ChrW(GS))               'split into an array where the AVAL header is one element and the squitter data another
         '"AVALHEADER",                                  "Text for an output header"
         '"MultiPSK V5.32.4.0",                           "Identifying text for software which generated the data"
         '"20180830113138",                              "Date/time the data was produced: yyyyMMddHHmmss in UTC"
@@ -1182,7 +1182,7 @@ Module ReadHFDLSquitterDataModule
         'the first record of SplitArray contains the squitter header data and the date
         'the following records contain the squitter data
 
-        SplitArray = Split(SystemTableMessage, ChrW(31))         'splitArray(0) contains the date, in form "03/24/23 18:01:00 
+        SplitArray = Split(SystemTableMessage, ChrW(US))         'splitArray(0) contains the date, in form "03/24/23 18:01:00 
         ' Only the first non-empty line is tried for the squitter time. If it parses, Exit For
         ' continues processing; if it does not, the log below is followed by Exit Sub. If
         ' every line is empty, SquitterMessageTime stays Date.MinValue.
@@ -1277,10 +1277,10 @@ Module ReadHFDLSquitterDataModule
         If DebugOtherEventsProcessTime Then
             SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock
                 ReceivedString = "ProcessMultiPSKMessage elapsed process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(50) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                 ProcessMessageElapsedTime = ProcessMessageElapsedTime - SquitterDataPopulateDatatableElapsedTime
                 ReceivedString = "ProcessMultiPSKMessage process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(50) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End SyncLock
         End If
 
@@ -1492,10 +1492,10 @@ Module ReadHFDLSquitterDataModule
         Dim languageIndexFound As Boolean = False
 
         Try
-            ' Fields are ChrW(31)-separated and read by fixed position 0 to 9. If an element
+            ' Fields are ChrW(US)-separated and read by fixed position 0 to 9. If an element
             ' is missing, the catch below logs and falls through to Return tempAVAL, so the
             ' caller gets only the fields read before the failure.
-            Templine = Split(inStr, ChrW(31))
+            Templine = Split(inStr, ChrW(US))
             tempAVAL.AVALText = UCase(Templine(0))
             tempAVAL.ApplicationNameAndVersion = Templine(1)
             tempAVAL.DateAndTime = DateTime.ParseExact(Left(Templine(2), 14), "yyyyMMddHHmmss", CultureInfo.InvariantCulture)

@@ -73,9 +73,9 @@ Public Class SQLiteDBClass
     End Sub
 
     ''' <summary>
-    ''' Retry counter rule for all wrappers here: success sets RetryCtr to 30, failure adds 1, and
-    ''' reaching 30 on failure ends the program. From 0, that allows 30 failed attempts, about 30
-    ''' seconds.
+    ''' Retry counter rule for all wrappers here: success sets RetryCtr to SQLITERETRYCTR (30),
+    ''' failure adds 1, and reaching it on failure ends the program. From 0, that allows 30 failed
+    ''' attempts, about 30 seconds.
     ''' </summary>
     Public Sub SQLiteDatabaseOpen(ByVal ProcedureName As String, ByRef RetryCtr As Integer, ByRef Con As SQLiteConnection)
 
@@ -87,14 +87,14 @@ Public Class SQLiteDBClass
             If RetryCtr > 0 Then
                 WriteToDebugOutputFile(DatabaseFilename & " found and can be opened @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End If
-            RetryCtr = 30
+            RetryCtr = SQLITERETRYCTR
 
         Catch ex As SQLiteException
             ProcessSQLiteException(ProcedureName & " - Open", DatabaseFilename, ex)
 
             RetryCtr += 1
             ' End stops the process at once, after the message box is closed.
-            If RetryCtr = 30 Then
+            If RetryCtr = SQLITERETRYCTR Then
                 MsgBox("SQLite FATAL Error - Database '" & DatabaseFilename & "' not available")
                 End
             End If
@@ -112,13 +112,13 @@ Public Class SQLiteDBClass
             If RetryCtr > 0 Then
                 WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End If
-            RetryCtr = 30
+            RetryCtr = SQLITERETRYCTR
 
         Catch ex As SQLiteException
             ProcessSQLiteException(ProcedureName & " - Reader", DatabaseFilename, ex)
 
             RetryCtr += 1
-            If RetryCtr = 30 Then
+            If RetryCtr = SQLITERETRYCTR Then
                 MsgBox("SQLite FATAL Error - Database '" & DatabaseFilename & "' not available")
                 End
             End If
@@ -133,13 +133,13 @@ Public Class SQLiteDBClass
             If RetryCtr > 0 Then
                 WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End If
-            RetryCtr = 30
+            RetryCtr = SQLITERETRYCTR
 
         Catch ex As SQLiteException
             ProcessSQLiteException(ProcedureName & " - ExecuteNonQuery", DatabaseFilename, ex)
 
             RetryCtr += 1
-            If RetryCtr = 30 Then
+            If RetryCtr = SQLITERETRYCTR Then
                 MsgBox("SQLite FATAL Error - Database '" & DatabaseFilename & "' not available")
                 End
             End If
@@ -153,13 +153,13 @@ Public Class SQLiteDBClass
             If RetryCtr > 0 Then
                 WriteToDebugOutputFile("Can now commit data to '" & DatabaseFilename & ". @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End If
-            RetryCtr = 30
+            RetryCtr = SQLITERETRYCTR
 
         Catch ex As SQLiteException
             ProcessSQLiteException(ProcedureName & " - Commit", DatabaseFilename, ex)
 
             RetryCtr += 1
-            If RetryCtr = 30 Then
+            If RetryCtr = SQLITERETRYCTR Then
                 MsgBox("SQLite FATAL Error - Unable to commit data to '" & DatabaseFilename & "'.")
                 End
             End If
@@ -187,7 +187,7 @@ Public Class SQLiteDBClass
                     WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                 End SyncLock
             End If
-            RetryCtr = 30
+            RetryCtr = SQLITERETRYCTR
 
         Catch ex As SQLiteException
             ' Code 1 is an SQL error in the statement itself, which a retry cannot cure. The
@@ -196,13 +196,13 @@ Public Class SQLiteDBClass
                 SyncLock SyncLocks.WriteToBadDataFileDatalock
                     WriteToBadDataOutputFile("SQLite Error in " & cmd.CommandText, False)
                 End SyncLock
-                RetryCtr = 30
+                RetryCtr = SQLITERETRYCTR
                 Exit Sub
             End If
             ProcessSQLiteException(ProcedureName & " - ExecuteScalar", DatabaseFilename, ex)
 
             RetryCtr += 1
-            If RetryCtr = 30 Then
+            If RetryCtr = SQLITERETRYCTR Then
                 MsgBox("SQLite FATAL Error - Database '" & DatabaseFilename & "' not available")
                 End
             End If
@@ -225,13 +225,13 @@ Public Class SQLiteDBClass
                     WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                 End SyncLock
             End If
-            RetryCtr = 30
+            RetryCtr = SQLITERETRYCTR
 
         Catch ex As SQLiteException
             ProcessSQLiteException(ProcedureName & " - AdapterFill", DatabaseFilename, ex)
 
             RetryCtr += 1
-            If RetryCtr = 30 Then
+            If RetryCtr = SQLITERETRYCTR Then
                 MsgBox("SQLite FATAL Error - Database '" & DatabaseFilename & "' not available")
                 End
             End If

@@ -64,9 +64,9 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                 Using New SQLiteCommand
                     i = 0
                     ' i is never changed inside this loop, so it ends only when SQLiteDatabaseOpen
-                    ' sets i to 30 or more or throws. The same holds for every Do While i < 30
+                    ' sets i to SQLITERETRYCTR or more or throws. The same holds for every such
                     ' loop in this class.
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseOpen("CreateHFDLActiveFrequenciesDB", i, sqlconnection1)
                     Loop
                     ' ActivatedAt and DeActivatedAt are DateTime columns. A record with no
@@ -85,34 +85,34 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                         End
                     End Try
                     i = 0
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseExecuteNonQuery("CreateHFDLActiveFrequenciesDB", i, cmd)
                     Loop
                     i = 0
                     ' Each of these indexes runs through the same retry loop as the table
                     ' creation.
                     cmd.CommandText = "CREATE INDEX ActiveFrequenciesGroundStationName On ActiveFrequencies(GroundStationName)"
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseExecuteNonQuery("CreateHFDLActiveFrequenciesDB", i, cmd)
                     Loop
                     i = 0
                     cmd.CommandText = "CREATE INDEX ActiveFrequenciesActivatedAt On ActiveFrequencies(ActivatedAt)"
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseExecuteNonQuery("CreateHFDLActiveFrequenciesDB", i, cmd)
                     Loop
                     i = 0
                     cmd.CommandText = "CREATE INDEX ActiveFrequenciesActivatedBy On ActiveFrequencies(ActivatedBy)"
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseExecuteNonQuery("CreateHFDLActiveFrequenciesDB", i, cmd)
                     Loop
                     i = 0
                     cmd.CommandText = "CREATE INDEX ActiveFrequenciesDeActivatedAt On ActiveFrequencies(DeActivatedAt)"
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseExecuteNonQuery("CreateHFDLActiveFrequenciesDB", i, cmd)
                     Loop
                     i = 0
                     cmd.CommandText = "CREATE INDEX ActiveFrequenciesDeActivatedBy On ActiveFrequencies(DeActivatedBy)"
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseExecuteNonQuery("CreateHFDLActiveFrequenciesDB", i, cmd)
                     Loop
                 End Using
@@ -164,7 +164,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
 
         Try
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseOpen("DeleteIncompleteActiveFrequencies", i, sqlconnection1)
             Loop
 
@@ -179,7 +179,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                 End
             End Try
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseExecuteNonQuery("DeleteIncompleteActiveFrequencies", i, cmd)
             Loop
             Try
@@ -226,7 +226,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
             ' the open and the retries.
             ProcessBeginTime = Now
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseOpen("InsertActivatedData", i, sqlconnection1)
             Loop
 
@@ -265,12 +265,12 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                         End Try
 
                         i = 0
-                        Do While i < 30
+                        Do While i < SQLITERETRYCTR
                             SQLiteDB.SQLiteDatabaseExecuteNonQuery("InsertActivatedData-Insert Data", i, cmd)
                         Loop
                     Next FrequencyCount
                     i = 0
-                    Do While i < 30
+                    Do While i < SQLITERETRYCTR
                         SQLiteDB.SQLiteDatabaseCommit("InsertActivatedData", i, InsertActiveFrequency)
                     Loop
                 End Using
@@ -306,7 +306,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                 ' written as "12.35", padded left to 10 characters after a 50-character label.
                 If DebugOtherEventsProcessTime = True Then
                     SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                        WriteToDebugOutputFile(("InsertActivatedData " & CStr(indata.Length) & " rows process time").PadRight(50) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                        WriteToDebugOutputFile(("InsertActivatedData " & CStr(indata.Length) & " rows process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                     End SyncLock
                 End If
             Catch ex As Exception
@@ -348,7 +348,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
         Try
             ProcessBeginTime = Now
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseOpen("UpdateDeActivatedDate", i, sqlconnection1)
             Loop
 
@@ -371,7 +371,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
             End Try
 
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseExecuteNonQuery("UpdateDeActivatedDate-Update Data", i, cmd)
             Loop
 
@@ -396,7 +396,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
 
             If DebugOtherEventsProcessTime = True Then
                 SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                    WriteToDebugOutputFile(("UpdateDeActivatedDate process time").PadRight(50) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(("UpdateDeActivatedDate process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                 End SyncLock
             End If
 
@@ -436,7 +436,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
             SQLq &= " ORDER BY ActivatedAt DESC"
 
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseOpen("ReadFrequencyDataIntoDataTable", i, sqlconnection1)
             Loop
             Try
@@ -451,7 +451,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
             End Try
 
             i = 0
-            Do While i < 30
+            Do While i < SQLITERETRYCTR
                 SQLiteDB.SQLiteDatabaseAdapterFill("ReadFrequencyDataIntoDataTable", i, sqliteDataAdapter1, FileHoldingDataTable)
             Loop
 

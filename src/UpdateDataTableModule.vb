@@ -73,7 +73,7 @@ Module UpdateDataTableModule
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
                 ' Fixed column widths keep timing lines aligned. For example, 12.345 ms prints as
                 ' "12.35" right-aligned in 10 characters after a 50-character name.
-                WriteToDebugOutputFile(SubRoutineName.PadRight(50) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile(SubRoutineName.PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End SyncLock
         End If
 
@@ -385,7 +385,7 @@ Module UpdateDataTableModule
                                 '
                                 ' Ground Station squitter data may have less than 4 frequencies so make sure the next few frequencies are nulled out.
                                 '
-                                For FrequencyListCount = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length To 3
+                                For FrequencyListCount = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length To MAXNUMBEROFFREQUENCIES - 1
                                     ' Clearing every slot after the last one reported stops
                                     ' frequencies a station has dropped from staying on screen. It
                                     ' also means CreateFinalFeedFrequencies stops at the right
@@ -492,7 +492,7 @@ SkipFrequency:
                                         '
                                         ' Ground Station squitter data may have less than 4 frequencies so make sure the next few frequencies are nulled out.
                                         '
-                                        For FrequencyListCount = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length To 3
+                                        For FrequencyListCount = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length To MAXNUMBEROFFREQUENCIES - 1
                                             ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = DBNull.Value
                                             ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = DBNull.Value
                                             ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = DBNull.Value
@@ -1193,7 +1193,7 @@ SkipFrequency:
 
         ' Stops at the first null slot, so a row with slots 8927, 10081, null, null gives
         ' "8927,10081". If Frequency1 is null the result is empty and Left throws.
-        For CheckCount = 0 To 3
+        For CheckCount = 0 To MAXNUMBEROFFREQUENCIES - 1
             If ActiveFrequencyRow("Frequency" & CStr(CheckCount + 1)) Is DBNull.Value Then
                 Exit For
             End If
@@ -1220,7 +1220,7 @@ SkipFrequency:
 
         FeedFrequencies = ""
 
-        For CheckCount = 0 To 3
+        For CheckCount = 0 To MAXNUMBEROFFREQUENCIES - 1
             If ActiveFrequencyRow("Frequency" & CStr(CheckCount + 1)) Is DBNull.Value Then
                 Exit For
             End If
