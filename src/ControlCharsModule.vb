@@ -53,19 +53,19 @@ Module ControlCharsModule
                                      Optional ByVal ReplacementString As String = "_") As String
         Dim invalidFilenameChars As Char() = Path.GetInvalidFileNameChars()
         Dim StringIndex As Integer = 0
-        Dim char08() As Char
+        Dim SafeFileNameChars() As Char
 
 
         ' A Nothing input fails here, outside the Try.
-        ReDim char08(inputFileName.Length - 1)
+        ReDim SafeFileNameChars(inputFileName.Length - 1)
 
         Try
             For Each c As Char In inputFileName
                 ' Replace invalid characters with the replacement character.
                 If Array.IndexOf(invalidFilenameChars, c) = -1 Then
-                    char08(StringIndex) = c
+                    SafeFileNameChars(StringIndex) = c
                 Else
-                    char08(StringIndex) = CChar(ReplacementString)
+                    SafeFileNameChars(StringIndex) = CChar(ReplacementString)
                 End If
                 StringIndex += 1
             Next
@@ -83,7 +83,7 @@ Module ControlCharsModule
         End Try
 
 
-        Return New String(char08)
+        Return New String(SafeFileNameChars)
     End Function
 
 End Module

@@ -18,7 +18,7 @@ Module HFDLSystemTableModule
             Dim VersionLine As Boolean = False
             Dim SystemTableVersion As String = ""
             Dim VersionFound As Boolean = False
-            Dim VersionNumberShort As Int16 = 0
+            Dim ShortValue As Int16 = 0
             Dim GroundStationId As String = ""
             Dim GroundStationData As String = ""
             Dim GroundStationFrequencies As String = ""
@@ -136,7 +136,7 @@ Module HFDLSystemTableModule
                                         ' Converting to Int16 rejects ids above 32767 with an
                                         ' overflow. That ends this counting pass, reported as
                                         ' Error 3, leaving only the stations counted so far.
-                                        VersionNumberShort = GroundStationId
+                                        ShortValue = GroundStationId
                                         NUMBEROFGROUNDSTATIONS = NUMBEROFGROUNDSTATIONS + 1
                                     Else
                                         ErrorString = "Ground Station Id '" & GroundStationId & "' is not numeric in '" & SystemTableFilename & "'" _
@@ -182,10 +182,10 @@ Module HFDLSystemTableModule
                                     ' The split is at the first hyphen, so the name must not
                                     ' contain one. Everything after it, including any further
                                     ' hyphens, becomes the country.
-                                    VersionNumberShort = InStr(SystemTableLines(iLoop), "-")
-                                    If VersionNumberShort > 0 Then
-                                        GroundStationData = GroundStationData & StrConv(Trim(Left(SystemTableLines(iLoop), VersionNumberShort - 1)), VbStrConv.ProperCase) & ","
-                                        GroundStationData = GroundStationData & StrConv(Trim(Mid(SystemTableLines(iLoop), VersionNumberShort + 1)), VbStrConv.ProperCase) & ","
+                                    ShortValue = InStr(SystemTableLines(iLoop), "-")
+                                    If ShortValue > 0 Then
+                                        GroundStationData = GroundStationData & StrConv(Trim(Left(SystemTableLines(iLoop), ShortValue - 1)), VbStrConv.ProperCase) & ","
+                                        GroundStationData = GroundStationData & StrConv(Trim(Mid(SystemTableLines(iLoop), ShortValue + 1)), VbStrConv.ProperCase) & ","
                                     Else
                                         ErrorString = "Station State/Country not found in " & SystemTableLines(iLoop) & "' in '" & SystemTableFilename & "'"
                                         ErrorString += vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
@@ -197,7 +197,7 @@ Module HFDLSystemTableModule
                                     ' more lines are skipped from there.
                                     iLoop = iLoop + 5
                                     Do While iLoop < LinesOfTextInFileLoaded AndAlso Left(SystemTableLines(iLoop), Len("Frequency ")) = "Frequency "
-                                        VersionNumberShort = InStr(SystemTableLines(iLoop), " Hz")
+                                        ShortValue = InStr(SystemTableLines(iLoop), " Hz")
                                         ' Eight characters after "Frequency " are taken and the
                                         ' last three are dropped to give kHz. For example
                                         ' "Frequency 21934000 Hz" gives "21934000", then "21934".
@@ -284,14 +284,14 @@ Module HFDLSystemTableModule
                     For iLoop = 0 To LinesOfTextInFileLoaded - 1
                         Try
                             If InStr(SystemTableLines(iLoop), "id = ") > 0 Then
-                                VersionNumberShort = InStr(SystemTableLines(iLoop), "id = ")
-                                GroundStationId = Trim(Mid(SystemTableLines(iLoop), VersionNumberShort + Len("id = ")))
+                                ShortValue = InStr(SystemTableLines(iLoop), "id = ")
+                                GroundStationId = Trim(Mid(SystemTableLines(iLoop), ShortValue + Len("id = ")))
                                 Try
                                     If Len(GroundStationId) > 0 Then
                                         If IsNumeric(GroundStationId) Then
                                             ' An id outside the Int16 range throws here, before a
                                             ' slot is added for it.
-                                            VersionNumberShort = GroundStationId
+                                            ShortValue = GroundStationId
                                         Else
                                             ErrorString = "Ground Station Id '" & GroundStationId & "' is not numeric in '" & SystemTableFilename & "'" _
                                                 & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
@@ -334,26 +334,26 @@ Module HFDLSystemTableModule
                                                 If InStr(SystemTableLines(k), "name = ") > 0 _
                                                         Or InStr(SystemTableLines(k), "name: ") > 0 Then
                                                     If InStr(SystemTableLines(k), "name = ") > 0 Then
-                                                        VersionNumberShort = InStr(SystemTableLines(k), "name = ")
+                                                        ShortValue = InStr(SystemTableLines(k), "name = ")
                                                         ' The +1 skips the one character that follows the
                                                         ' marker. A trailing double quote is removed below,
                                                         ' so a quoted value keeps only its text.
-                                                        GroundStationData = Mid(SystemTableLines(k), VersionNumberShort + Len("name = ") + 1)
+                                                        GroundStationData = Mid(SystemTableLines(k), ShortValue + Len("name = ") + 1)
                                                     End If
                                                     If InStr(SystemTableLines(k), "name: ") > 0 Then
-                                                        VersionNumberShort = InStr(SystemTableLines(k), "name: ")
-                                                        GroundStationData = Mid(SystemTableLines(k), VersionNumberShort + Len("name: ") + 1)
+                                                        ShortValue = InStr(SystemTableLines(k), "name: ")
+                                                        GroundStationData = Mid(SystemTableLines(k), ShortValue + Len("name: ") + 1)
                                                     End If
                                                     ' The split is at the first comma. Text before it is
                                                     ' the name and the rest is the country, each in
                                                     ' proper case.
-                                                    VersionNumberShort = InStr(GroundStationData, ",")
-                                                    If VersionNumberShort > 0 Then
+                                                    ShortValue = InStr(GroundStationData, ",")
+                                                    If ShortValue > 0 Then
                                                         If Right(GroundStationData, 1) = """" Then
                                                             GroundStationData = Left(GroundStationData, Len(GroundStationData) - 1)
                                                         End If
-                                                        SystemTable(SystemTable.Length - 1) += StrConv(Trim(Left(GroundStationData, VersionNumberShort - 1)), VbStrConv.ProperCase) & ","
-                                                        SystemTable(SystemTable.Length - 1) += StrConv(Trim(Mid(GroundStationData, VersionNumberShort + 1)), VbStrConv.ProperCase) & ","
+                                                        SystemTable(SystemTable.Length - 1) += StrConv(Trim(Left(GroundStationData, ShortValue - 1)), VbStrConv.ProperCase) & ","
+                                                        SystemTable(SystemTable.Length - 1) += StrConv(Trim(Mid(GroundStationData, ShortValue + 1)), VbStrConv.ProperCase) & ","
                                                     Else
                                                         ErrorString = "Station State/Country not found in " & SystemTableLines(k) & "' in '" & SystemTableFilename & "'"
                                                         ErrorString += vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
@@ -453,17 +453,17 @@ Module HFDLSystemTableModule
     ''' </summary>
     Public Sub LoadGroundStationTimeZones(HFDLGroundStationTimeZonesFilename As String)
 
-        Dim ErrorString As String = ""
+        Dim TimeZoneLine As String = ""
 
         Dim GroundStationTimeZoneData As StreamReader = New StreamReader(HFDLGroundStationTimeZonesFilename, System.Text.Encoding.Default)
         ' The list is emptied first so that reloading does not append to earlier entries.
         ReDim HFDLGroundStationTimeZones(-1)
         Try
             Do While GroundStationTimeZoneData.EndOfStream = False
-                ErrorString = Trim(GroundStationTimeZoneData.ReadLine)
-                If Len(ErrorString) > 0 AndAlso Left(ErrorString, 1) <> ";" Then
+                TimeZoneLine = Trim(GroundStationTimeZoneData.ReadLine)
+                If Len(TimeZoneLine) > 0 AndAlso Left(TimeZoneLine, 1) <> ";" Then
                     ReDim Preserve HFDLGroundStationTimeZones(HFDLGroundStationTimeZones.Length)
-                    HFDLGroundStationTimeZones(HFDLGroundStationTimeZones.Length - 1) = ErrorString
+                    HFDLGroundStationTimeZones(HFDLGroundStationTimeZones.Length - 1) = TimeZoneLine
                 End If
             Loop
 
@@ -488,13 +488,13 @@ Module HFDLSystemTableModule
         Dim GroundStationTimeZoneInfo As System.TimeZoneInfo = Nothing
         Dim TimeInTimeZone As DateTime = Nothing
         Dim LocalTimes As String = ""
-        Dim dTempString As String
+        Dim DayWithSuffix As String
 
         Dim WorkingTime As DateTime = Now()
         WorkingTime = WorkingTime.ToUniversalTime
-        dTempString = getNumberWithSuffix(CInt(Format(WorkingTime.Day)))
+        DayWithSuffix = getNumberWithSuffix(CInt(Format(WorkingTime.Day)))
         LocalTimes += "Time now = " & Format(Now.ToUniversalTime, "ddd MMM ") _
-                        & dTempString & " @ " & Format(Now.ToUniversalTime, "HH:mm") & " UTC" _
+                        & DayWithSuffix & " @ " & Format(Now.ToUniversalTime, "HH:mm") & " UTC" _
                         & vbCrLf & vbCrLf
 
 
@@ -512,9 +512,9 @@ Module HFDLSystemTableModule
 
                 ' The suffix uses the station's local day, which can differ from the UTC day in
                 ' the header.
-                dTempString = getNumberWithSuffix(CInt(Format(TimeInTimeZone.Day)))
+                DayWithSuffix = getNumberWithSuffix(CInt(Format(TimeInTimeZone.Day)))
                 TempString += "Local time = " & Format(TimeInTimeZone, "ddd MMM ")
-                TempString += dTempString & " @ "
+                TempString += DayWithSuffix & " @ "
                 TempString += Format(TimeInTimeZone, "HH:mm")
                 ' Padding names to 30 characters lines up the time column.
                 LocalTimes += StationName.PadRight(30) & TempString & vbCrLf

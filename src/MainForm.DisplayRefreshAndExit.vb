@@ -75,7 +75,7 @@ Partial Public Class MainForm
 
   Private Sub RefreshActiveFrequencyDisplay()
 
-    Dim ScollRowIndex As Integer = 0
+    Dim ScrollRowIndex As Integer = 0
     Dim StartProcessTime As Date = Nothing
     Dim EndProcessTime As Date = Nothing
     Dim ProcessTime As TimeSpan = Nothing
@@ -103,7 +103,7 @@ Partial Public Class MainForm
       ' The scroll position is taken before rebinding and restored afterwards, clamped to the last
       ' row. For example, scrolled to row 40 with 30 rows left gives row 29.
       If ActiveFrequencyDataGrid.RowCount > 0 Then
-        ScollRowIndex = ActiveFrequencyDataGrid.FirstDisplayedScrollingRowIndex
+        ScrollRowIndex = ActiveFrequencyDataGrid.FirstDisplayedScrollingRowIndex
       End If
 
       Try
@@ -234,10 +234,10 @@ Partial Public Class MainForm
 
         Next Rowcount
 
-        If ScollRowIndex > ActiveFrequencyDataGrid.RowCount - 1 Then
+        If ScrollRowIndex > ActiveFrequencyDataGrid.RowCount - 1 Then
           ActiveFrequencyDataGrid.FirstDisplayedScrollingRowIndex = ActiveFrequencyDataGrid.RowCount - 1
         Else
-          ActiveFrequencyDataGrid.FirstDisplayedScrollingRowIndex = ScollRowIndex
+          ActiveFrequencyDataGrid.FirstDisplayedScrollingRowIndex = ScrollRowIndex
         End If
 
       Catch ex As Exception

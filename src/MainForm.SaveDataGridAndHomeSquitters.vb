@@ -21,7 +21,7 @@ Partial Public Class MainForm
         Dim BeginTime As DateTime = Now()
         Dim OffsetTime As DateTime = #12:00:00 AM#
         Dim BeginDateWAS As DateTime
-        Dim BeginTimeSpanWAS As TimeSpan = New TimeSpan
+        Dim ElapsedTime As TimeSpan = New TimeSpan
         Dim DataGridColumns() As ColumnDisplayStructure
         Dim CurrentColumnTitle As String
         Dim CurrentLineLength As Integer
@@ -135,12 +135,12 @@ Partial Public Class MainForm
                 CSVWriter.Close()
 
                 ' Times only the .csv pass. BeginTime is reset below for the report pass.
-                BeginTimeSpanWAS = Now() - BeginTime
+                ElapsedTime = Now() - BeginTime
 
 
                 If DebugOtherEventsProcessTime Then
                     SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                        WriteToDebugOutputFile("SavedDataGridContents csv".PadRight(DEBUGPADDINGLENGTH) & BeginTimeSpanWAS.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                        WriteToDebugOutputFile("SavedDataGridContents csv".PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                     End SyncLock
                 End If
 
@@ -286,12 +286,12 @@ Partial Public Class MainForm
 
 
         ' If an exception skips the reset of BeginTime, this span covers both passes.
-        BeginTimeSpanWAS = Now() - BeginTime
+        ElapsedTime = Now() - BeginTime
 
 
         If DebugOtherEventsProcessTime Then
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                WriteToDebugOutputFile("SavedDataGridContents txt".PadRight(DEBUGPADDINGLENGTH) & BeginTimeSpanWAS.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("SavedDataGridContents txt".PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
             End SyncLock
         End If
 

@@ -213,10 +213,10 @@ Partial Public Class MainForm
                     Next
 
                 Catch ex As Exception
-                    Dim Source1 As String = ""
+                    Dim ErrorValues As String = ""
 
                     ErrorDisplay.SetErrorMessage(ex.Message)
-                    ErrorDisplay.SetErrorValues(Source1)
+                    ErrorDisplay.SetErrorValues(ErrorValues)
                     ErrorDisplay.SetOriginatingCode("ReadHFDLActiveFrequenciesConfigurationFile - Validate Section Headers")
                     ErrorDisplay.ProcessErrorMessage(True, "", True)
 
@@ -473,10 +473,10 @@ Partial Public Class MainForm
                     End If
 
                 Catch ex As Exception
-                    Dim Source1 As String = ""
+                    Dim ErrorValues As String = ""
 
                     ErrorDisplay.SetErrorMessage(ex.Message)
-                    ErrorDisplay.SetErrorValues(Source1)
+                    ErrorDisplay.SetErrorValues(ErrorValues)
                     ErrorDisplay.SetOriginatingCode("ReadHFDLActiveFrequenciesConfigurationFile - Load ini settings")
                     ErrorDisplay.ProcessErrorMessage(True, "", True)
 
@@ -486,10 +486,10 @@ Partial Public Class MainForm
 
         Catch ex As Exception
 
-            Dim Source1 As String = ""
+            Dim ErrorValues As String = ""
 
             ErrorDisplay.SetErrorMessage(ex.Message)
-            ErrorDisplay.SetErrorValues(Source1)
+            ErrorDisplay.SetErrorValues(ErrorValues)
             ErrorDisplay.SetOriginatingCode("ReadHFDLActiveFrequenciesConfigurationFile")
             ErrorDisplay.ProcessErrorMessage(True, "", True)
 

@@ -9,7 +9,7 @@ Public Class OptionsColoursFontsForm
 
     Dim ColoursFontsFormLoaded As Boolean = False
     Dim ColoursFontsChangesMade As Boolean = False
-    Dim ErrorDsplay As New ErrorDisplayClass
+    Dim ErrorDisplay As New ErrorDisplayClass
 
     Private Sub OptionsColoursFontsForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try

@@ -30,24 +30,24 @@ Public Class OptionsLogFilesForm
             LogFileFolderLabel.Text = "<<Not Assigned>>"
         End If
 
-        Dim T As FormSettingsStructure
+        Dim LogFilesFormSettings As FormSettingsStructure
 
-        T = GetFormSettings(My.Settings.OptionsLogFilesFormSettings)
+        LogFilesFormSettings = GetFormSettings(My.Settings.OptionsLogFilesFormSettings)
 
-        If T.FormX <> 0 Then   ' otherwise form is minimized or in some other state
+        If LogFilesFormSettings.FormX <> 0 Then   ' otherwise form is minimized or in some other state
 
             Me.StartPosition = FormStartPosition.Manual
-            Me.Left = T.FormX
-            Me.Top = T.FormY
+            Me.Left = LogFilesFormSettings.FormX
+            Me.Top = LogFilesFormSettings.FormY
             ' Height is always the fixed design height; only position and width are restored.
             Me.Height = OPTIONSLOGFILESFORMHEIGHT
         End If
 
         ' For example, a stored width of 200 gives 273.
-        If T.FormWidth < OPTIONSLOGFILESFORMWIDTH Then    ' don't allow form to shrink smaller than it was designed for
+        If LogFilesFormSettings.FormWidth < OPTIONSLOGFILESFORMWIDTH Then    ' don't allow form to shrink smaller than it was designed for
             Me.Width = OPTIONSLOGFILESFORMWIDTH
         Else
-            Me.Width = T.FormWidth
+            Me.Width = LogFilesFormSettings.FormWidth
         End If
 
 

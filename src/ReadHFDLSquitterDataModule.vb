@@ -550,7 +550,7 @@ Module ReadHFDLSquitterDataModule
                 'the ground station name is followed by a line containing the active frequencies
                 If InStr(inArray(inIndex + 2), DUMPHFDLSQUITTERFREQUENCIESINUSETEXT) > 0 Then
                     'further processing
-                    Dim tempSystemTableMessage() As String
+                    Dim CheckedFrequencies() As String
                     Try
                         StartPosition = InStr(inArray(inIndex + 2), DUMPHFDLSQUITTERFREQUENCIESINUSETEXT)
                         'get the list of freqs (separated by commas), remove the decimal value, validate each frequency and check if the frequency is allowed for this groundstation
@@ -646,11 +646,11 @@ Module ReadHFDLSquitterDataModule
 
                         ' The list is stored in reverse of the feed's order. For example,
                         ' "2929", "6532", "8977" becomes "8977", "6532", "2929".
-                        ReDim tempSystemTableMessage(NewFreqs.Length - 1)
+                        ReDim CheckedFrequencies(NewFreqs.Length - 1)
                         For j = 0 To NewFreqs.Length - 1
-                            tempSystemTableMessage(j) = NewFreqs(j)
+                            CheckedFrequencies(j) = NewFreqs(j)
                         Next
-                        ReverseFrequencyOrder(tempSystemTableMessage, outFrequencies)
+                        ReverseFrequencyOrder(CheckedFrequencies, outFrequencies)
                     End If
 
                 Else
