@@ -38,7 +38,7 @@ Module FormSettingsModule
 
         ' Unit Separator (31) never appears in integer text, so splitting on it is unambiguous.
         ' For example, 10, 20, 300, 400 become "10" US "20" US "300" US "400".
-        SetFormSettings = CStr(inFormX) & Chr(US) & CStr(inFormY) & Chr(US) & CStr(inFormHeight) & Chr(US) & CStr(inFormWidth)
+        SetFormSettings = inFormX & Chr(US) & inFormY & Chr(US) & inFormHeight & Chr(US) & inFormWidth
 
     End Function
 

@@ -492,7 +492,7 @@ Module HFDLSystemTableModule
 
         Dim WorkingTime As DateTime = Now()
         WorkingTime = WorkingTime.ToUniversalTime
-        DayWithSuffix = getNumberWithSuffix(CInt(Format(WorkingTime.Day)))
+        DayWithSuffix = getNumberWithSuffix(WorkingTime.Day)
         LocalTimes += "Time now = " & Format(Now.ToUniversalTime, "ddd MMM ") _
                         & DayWithSuffix & " @ " & Format(Now.ToUniversalTime, "HH:mm") & " UTC" _
                         & vbCrLf & vbCrLf
@@ -512,7 +512,7 @@ Module HFDLSystemTableModule
 
                 ' The suffix uses the station's local day, which can differ from the UTC day in
                 ' the header.
-                DayWithSuffix = getNumberWithSuffix(CInt(Format(TimeInTimeZone.Day)))
+                DayWithSuffix = getNumberWithSuffix(TimeInTimeZone.Day)
                 TempString += "Local time = " & Format(TimeInTimeZone, "ddd MMM ")
                 TempString += DayWithSuffix & " @ "
                 TempString += Format(TimeInTimeZone, "HH:mm")

@@ -77,7 +77,6 @@ Partial Public Class MainForm
 
     Dim ScrollRowIndex As Integer = 0
     Dim StartProcessTime As Date = Nothing
-    Dim EndProcessTime As Date = Nothing
     Dim ProcessTime As TimeSpan = Nothing
     Dim LogMessage As String = ""
 
@@ -254,8 +253,7 @@ Partial Public Class MainForm
 
       If DebugOtherEventsProcessTime = True Then
         SyncLock SyncLocks.WriteToDebugDataFileDatalock
-          Dim ProcessFunction As String = "RefreshActiveFrequencyDisplay process time"
-          WriteToDebugOutputFile(ProcessFunction.PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartProcessTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+          WriteToDebugOutputFile("RefreshActiveFrequencyDisplay process time".PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartProcessTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
         End SyncLock
       End If
 

@@ -19,11 +19,8 @@ Partial Public Class MainForm
         Dim CurrentLineArray() As String
         Dim I As Integer
         Dim BeginTime As DateTime = Now()
-        Dim OffsetTime As DateTime = #12:00:00 AM#
-        Dim BeginDateWAS As DateTime
         Dim ElapsedTime As TimeSpan = New TimeSpan
         Dim DataGridColumns() As ColumnDisplayStructure
-        Dim CurrentColumnTitle As String
         Dim CurrentLineLength As Integer
         Dim TotalLineLength As Integer
 

@@ -251,7 +251,7 @@ Partial Public Class MainForm
 
             Dim valuestring As String = ""
 
-            valuestring = "e.ColumnIndex" & "|" & CStr(e.ColumnIndex)
+            valuestring = "e.ColumnIndex" & "|" & e.ColumnIndex
 
             ErrorDisplay.SetErrorMessage(ex.Message)
             ErrorDisplay.SetErrorValues(valuestring)

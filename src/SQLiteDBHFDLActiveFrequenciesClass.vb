@@ -306,7 +306,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                 ' written as "12.35", padded left to 10 characters after a 50-character label.
                 If DebugOtherEventsProcessTime = True Then
                     SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                        WriteToDebugOutputFile(("InsertActivatedData " & CStr(indata.Length) & " rows process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                        WriteToDebugOutputFile(("InsertActivatedData " & indata.Length & " rows process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
                     End SyncLock
                 End If
             Catch ex As Exception

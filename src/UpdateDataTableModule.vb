@@ -280,15 +280,15 @@ Module UpdateDataTableModule
                                         ' ReceivedAt and SORTReceivedAt. Slots are filled from 1
                                         ' upward in squitter order, which
                                         ' CreateFinalFeedFrequencies relies on.
-                                        ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = CInt(inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount))
+                                        ActiveFrequencyRows(0)("Frequency" & FrequencyListCount + 1) = CInt(inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount))
                                         If Len(FeedFrequencyData) > 0 Then
                                             ErrorLineno = 18
                                             If InStr("," & FeedFrequencyData & ",", "," & inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & ",") = 0 Then
                                                 '
                                                 ' This frequency has not already been received from the same ground station
                                                 '
-                                                ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = inSquitterData.OriginatingDateTime
-                                                ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = Format(inSquitterData.OriginatingDateTime, DateFormat)
+                                                ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = inSquitterData.OriginatingDateTime
+                                                ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = Format(inSquitterData.OriginatingDateTime, DateFormat)
 
                                                 SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                     WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
@@ -336,18 +336,18 @@ Module UpdateDataTableModule
                                                 '
                                                 ' Update the datatable with the original received date for reporting timeouts and reporting the sort order when new and old data is merging
                                                 '
-                                                ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = FeedDateValue
+                                                ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = FeedDateValue
                                                 ' Restoring the first-received time keeps timeouts
                                                 ' and the sort order based on when the frequency
                                                 ' first appeared, not on the latest squitter that
                                                 ' repeated it.
-                                                ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = Format(FeedDateValue, DateFormat)
+                                                ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = Format(FeedDateValue, DateFormat)
                                             End If
                                             ErrorLineno = 20
                                         Else
                                             ErrorLineno = 21
-                                            ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = inSquitterData.OriginatingDateTime
-                                            ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = Format(inSquitterData.OriginatingDateTime, DateFormat)
+                                            ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = inSquitterData.OriginatingDateTime
+                                            ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = Format(inSquitterData.OriginatingDateTime, DateFormat)
 
                                             SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                 WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
@@ -390,9 +390,9 @@ Module UpdateDataTableModule
                                     ' frequencies a station has dropped from staying on screen. It
                                     ' also means CreateFinalFeedFrequencies stops at the right
                                     ' slot.
-                                    ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = DBNull.Value
-                                    ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = DBNull.Value
-                                    ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = DBNull.Value
+                                    ActiveFrequencyRows(0)("Frequency" & FrequencyListCount + 1) = DBNull.Value
+                                    ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = DBNull.Value
+                                    ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = DBNull.Value
                                 Next
                                 ErrorLineno = 24
                             Else
@@ -413,14 +413,14 @@ Module UpdateDataTableModule
                                                 ' Found a record
                                                 ' Update the frequecny data
                                                 '
-                                                ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = CInt(inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount))
+                                                ActiveFrequencyRows(0)("Frequency" & FrequencyListCount + 1) = CInt(inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount))
                                                 If Len(FeedFrequencyData) > 0 Then
                                                     If InStr("," & FeedFrequencyData & ",", "," & inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & ",") = 0 Then
                                                         '
                                                         ' This frequency has not already been received from the same ground station
                                                         '
-                                                        ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = inSquitterData.OriginatingDateTime
-                                                        ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = Format(inSquitterData.OriginatingDateTime, DateFormat)
+                                                        ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = inSquitterData.OriginatingDateTime
+                                                        ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = Format(inSquitterData.OriginatingDateTime, DateFormat)
                                                         SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                             WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
                                                                                                 inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
@@ -452,11 +452,11 @@ Module UpdateDataTableModule
                                                             Exit For
                                                         End If
                                                     Next
-                                                    ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = FeedDateValue
-                                                    ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = Format(FeedDateValue, DateFormat)
+                                                    ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = FeedDateValue
+                                                    ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = Format(FeedDateValue, DateFormat)
                                                 Else
-                                                    ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = inSquitterData.OriginatingDateTime
-                                                    ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = Format(inSquitterData.OriginatingDateTime, DateFormat)
+                                                    ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = inSquitterData.OriginatingDateTime
+                                                    ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = Format(inSquitterData.OriginatingDateTime, DateFormat)
                                                     SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                         WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
                                                                                             inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
@@ -493,9 +493,9 @@ SkipFrequency:
                                         ' Ground Station squitter data may have less than 4 frequencies so make sure the next few frequencies are nulled out.
                                         '
                                         For FrequencyListCount = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency.Length To MAXNUMBEROFFREQUENCIES - 1
-                                            ActiveFrequencyRows(0)("Frequency" & CStr(FrequencyListCount + 1)) = DBNull.Value
-                                            ActiveFrequencyRows(0)("SORTReceivedAt" & CStr(FrequencyListCount + 1)) = DBNull.Value
-                                            ActiveFrequencyRows(0)("ReceivedAt" & CStr(FrequencyListCount + 1)) = DBNull.Value
+                                            ActiveFrequencyRows(0)("Frequency" & FrequencyListCount + 1) = DBNull.Value
+                                            ActiveFrequencyRows(0)("SORTReceivedAt" & FrequencyListCount + 1) = DBNull.Value
+                                            ActiveFrequencyRows(0)("ReceivedAt" & FrequencyListCount + 1) = DBNull.Value
                                         Next
                                     End If
                                 Catch ex As Exception
@@ -623,7 +623,6 @@ SkipFrequency:
         Dim GroundStationFrequencyName As String
         Dim SquitterFrequencyList As String
         Dim FrequencyFound As Boolean
-        Dim FeedDate As DateTime
 
         SQLiteHFDLActiveFrequenciesRoutines = New SQLiteDBHFDLActiveFrequenciesClass()
 
@@ -1194,10 +1193,10 @@ SkipFrequency:
         ' Stops at the first null slot, so a row with slots 8927, 10081, null, null gives
         ' "8927,10081". If Frequency1 is null the result is empty and Left throws.
         For CheckCount = 0 To MAXNUMBEROFFREQUENCIES - 1
-            If ActiveFrequencyRow("Frequency" & CStr(CheckCount + 1)) Is DBNull.Value Then
+            If ActiveFrequencyRow("Frequency" & CheckCount + 1) Is DBNull.Value Then
                 Exit For
             End If
-            FeedFrequencies = FeedFrequencies + (ActiveFrequencyRow("Frequency" & CStr(CheckCount + 1)) & ",")
+            FeedFrequencies = FeedFrequencies + (ActiveFrequencyRow("Frequency" & CheckCount + 1) & ",")
         Next
         Return (Left(FeedFrequencies, Len(FeedFrequencies) - 1))
     End Function
@@ -1221,12 +1220,12 @@ SkipFrequency:
         FeedFrequencies = ""
 
         For CheckCount = 0 To MAXNUMBEROFFREQUENCIES - 1
-            If ActiveFrequencyRow("Frequency" & CStr(CheckCount + 1)) Is DBNull.Value Then
+            If ActiveFrequencyRow("Frequency" & CheckCount + 1) Is DBNull.Value Then
                 Exit For
             End If
             ' SORTReceivedAt holds the restored first-received time, so the stored stamp survives
             ' later squitters. It is parsed back with ParseExact in the same format.
-            FeedFrequencies = FeedFrequencies + (ActiveFrequencyRow("Frequency" & CStr(CheckCount + 1)) & "," & Format(ActiveFrequencyRow("SORTReceivedAt" & CStr(CheckCount + 1)), "yyyyMMddHHmmss") & ",")
+            FeedFrequencies = FeedFrequencies + (ActiveFrequencyRow("Frequency" & CheckCount + 1) & "," & Format(ActiveFrequencyRow("SORTReceivedAt" & CheckCount + 1), "yyyyMMddHHmmss") & ",")
         Next
         Return (Left(FeedFrequencies, Len(FeedFrequencies) - 1))
     End Function
