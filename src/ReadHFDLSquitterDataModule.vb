@@ -173,12 +173,11 @@ Module ReadHFDLSquitterDataModule
         ' the ground stations. Any rejection of the first station, or any caught exception,
         ' drops the whole message.
         Dim SquitterMessageTime As Date
-        Dim DumpHFDLReceiveMessage As String = ""
         Dim SplitArray() As String = {}
         Dim StartPosition As Integer = 0
         Dim inMessageWithCRLF As String = ""
         Dim SystemTableMessage As String = ""
-        Dim SplitSystemTableMessage() As String = {}
+        Dim GroundStationFrequencies() As String = {}
         Dim GroundStationName As String = ""
         Dim AddRecord As HFDLActiveFrequencyDataStructure
         Dim DatetimeCurrent As Date = Date.MinValue
@@ -334,13 +333,13 @@ Module ReadHFDLSquitterDataModule
                             If InStr(SplitArray(r), DUMPHFDLSQUITTERGROUNDSTATIONSTATUSTEXT) > 0 Then
                                 'ground station name and frequencies are on following lines
                                 If InStr(SplitArray(r + 1), DUMPHFDLSQUITTERGROUNDSTATIONID) > 0 Then
-                                    ReDim SplitSystemTableMessage(-1)
+                                    ReDim GroundStationFrequencies(-1)
                                     'the next line after the system table status line identifies the name of the ground station and lists the frequencies in "dumphfdl" configured order
                                     'or nothing if the groundstation is not active
                                     'Ground station status: DEHO, SSID: O
                                     '   ID: DEHO
                                     '   freqs active [clean by survyes: 7 minutes ago]: 2929.0, 6532.0, 8977.0, 11384.0, 17934.0 kHz
-                                    ExtractDumpHFDLGroundStationNameAndFrequencies(r + 1, SplitArray, inMessageWithCRLF, GroundStationName, SplitSystemTableMessage)           'get the name of the groundstation which is used to collect each update from the system table
+                                    ExtractDumpHFDLGroundStationNameAndFrequencies(r + 1, SplitArray, inMessageWithCRLF, GroundStationName, GroundStationFrequencies)           'get the name of the groundstation which is used to collect each update from the system table
                                     If Len(GroundStationName) = 0 Then
                                         'error already logged
                                         Exit Sub
@@ -348,7 +347,7 @@ Module ReadHFDLSquitterDataModule
                                     ' For the first station, a rejected frequency list
                                     ' (Nothing) drops the message. For later stations, handled
                                     ' further down, only that station is left out.
-                                    If SplitSystemTableMessage Is Nothing Then
+                                    If GroundStationFrequencies Is Nothing Then
                                         Exit Sub
                                     End If
 
@@ -361,7 +360,7 @@ Module ReadHFDLSquitterDataModule
                                     'save GroundStation name and frequencies
                                     ReDim Preserve AddRecord.GroundStationData(UBound(AddRecord.GroundStationData) + 1)
                                     AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).GroundStationName = GroundStationName
-                                    AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = SplitSystemTableMessage
+                                    AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = GroundStationFrequencies
                                 End If
 
                                 'ID must be the first line in the loop
@@ -376,10 +375,10 @@ Module ReadHFDLSquitterDataModule
                                 ' the test is < UBound.
                                 While StartPosition < UBound(SplitArray)
                                     If InStr(SplitArray(StartPosition), DUMPHFDLSQUITTERGROUNDSTATIONID) > 0 Then
-                                        ReDim SplitSystemTableMessage(-1)
+                                        ReDim GroundStationFrequencies(-1)
                                         'the ID line identifies the name of the ground station and the frequencies follow in "dumphfdl" configured order
                                         'or nothing if the groundstation is not active
-                                        ExtractDumpHFDLGroundStationNameAndFrequencies(StartPosition, SplitArray, inMessageWithCRLF, GroundStationName, SplitSystemTableMessage)
+                                        ExtractDumpHFDLGroundStationNameAndFrequencies(StartPosition, SplitArray, inMessageWithCRLF, GroundStationName, GroundStationFrequencies)
                                         If Len(GroundStationName) = 0 Then
                                             'error already logged
                                             Exit Sub
@@ -388,11 +387,11 @@ Module ReadHFDLSquitterDataModule
                                         ' A rejected later station is simply not added. An
                                         ' empty name, tested just above, still ends the whole
                                         ' message and discards the stations already collected.
-                                        If SplitSystemTableMessage IsNot Nothing Then
+                                        If GroundStationFrequencies IsNot Nothing Then
                                             'save GroundStation name and frequencies
                                             ReDim Preserve AddRecord.GroundStationData(UBound(AddRecord.GroundStationData) + 1)
                                             AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).GroundStationName = GroundStationName
-                                            AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = SplitSystemTableMessage
+                                            AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = GroundStationFrequencies
                                         End If
                                     End If
                                     StartPosition += 1
@@ -680,9 +679,8 @@ Module ReadHFDLSquitterDataModule
     ''' PC-HFDL datagram. The first accepted station becomes the originating station.
     ''' </summary>
     Private Sub ProcessPCHFDLMessage(inMessage As String)
-        Dim DumpHFDLReceiveMessage As String = ""
         Dim SplitArray() As String = {}
-        Dim SplitSystemTableMessage() As String = {}
+        Dim GroundStationFrequencies() As String = {}
         Dim StartPosition As Integer = 0
         Dim inMessageWithCRLF As String = ""
         Dim SystemTableMessage As String = ""
@@ -693,7 +691,7 @@ Module ReadHFDLSquitterDataModule
         Dim ReceivedString As String = ""
         Dim SquitterDataPopulateDatatableElapsedTime As New TimeSpan(0)
         Dim ProcessMessageElapsedTime As New TimeSpan(0)
-        Dim bytesReceivedString As String
+        Dim SquitterTimeText As String
         Dim inSystemTableVersion As String
 
         Try
@@ -746,11 +744,11 @@ Module ReadHFDLSquitterDataModule
                         ' example "08:33:00 UTC ". If " UTC " starts within the first 8
                         ' characters, Mid gets a start below 1 and throws, and the catch below
                         ' drops the message.
-                        bytesReceivedString = Mid(SplitArray(i), StartPosition - 8, 8)
+                        SquitterTimeText = Mid(SplitArray(i), StartPosition - 8, 8)
 
                         ' An unreadable time drops the message. It is logged whatever the
                         ' LogBadDataPCHFDL setting is.
-                        If Not DateTime.TryParseExact(bytesReceivedString, "HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, SquitterMessageTime) Then
+                        If Not DateTime.TryParseExact(SquitterTimeText, "HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, SquitterMessageTime) Then
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                 MainModule.WriteToBadDataOutputFile("PC-HFDL Extract Squitter Time - No time found in" & vbCrLf & SplitArray(i), False)
                             End SyncLock
@@ -758,7 +756,7 @@ Module ReadHFDLSquitterDataModule
                         End If
 
                         'PC-HFDL squitter time is UTC, so add with today's date
-                        SquitterMessageTime = Date.ParseExact(Format(Now.ToUniversalTime, "yyyyMMdd") & " " & bytesReceivedString, "yyyyMMdd HH:mm:ss", CultureInfo.InvariantCulture)
+                        SquitterMessageTime = Date.ParseExact(Format(Now.ToUniversalTime, "yyyyMMdd") & " " & SquitterTimeText, "yyyyMMdd HH:mm:ss", CultureInfo.InvariantCulture)
 
                         ' DateDiff counts hour boundaries crossed from now in UTC to the squitter
                         ' time. A squitter 23 or more hours ahead was sent before midnight, so it
@@ -767,7 +765,7 @@ Module ReadHFDLSquitterDataModule
                             'reading data from PC-HFDL, the squitter time is UTC, so we should not get many messages logged here.
                             SquitterMessageTime = DateAdd(DateInterval.Day, -1, SquitterMessageTime)
                             SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock
-                                MainModule.WriteToDebugOutputFile("PC-HFDL Midnight Rollover Extract Squitter Time converted from " & bytesReceivedString & " to " & SquitterMessageTime & vbCrLf & SplitArray(i), False)
+                                MainModule.WriteToDebugOutputFile("PC-HFDL Midnight Rollover Extract Squitter Time converted from " & SquitterTimeText & " to " & SquitterMessageTime & vbCrLf & SplitArray(i), False)
                             End SyncLock
                         End If
 
@@ -801,14 +799,14 @@ Module ReadHFDLSquitterDataModule
                     ' the lines directly after it are collected as further stations.
                     If InStr(SplitArray(i), PCHFDLACTIVEFREQUENCIESTEXT) > 0 Then
                         'PC-HFDL squitter may contain the current status of several ground stations in one squitter message
-                        ReDim SplitSystemTableMessage(-1)
-                        ExtractPCHFDLGroundStationNameAndFrequencies(i, SplitArray, inMessageWithCRLF, GroundStationName, SplitSystemTableMessage)         'get the name of the groundstation which is used to collect each update from the system table
+                        ReDim GroundStationFrequencies(-1)
+                        ExtractPCHFDLGroundStationNameAndFrequencies(i, SplitArray, inMessageWithCRLF, GroundStationName, GroundStationFrequencies)         'get the name of the groundstation which is used to collect each update from the system table
                         If Len(GroundStationName) = 0 Then
                             'errors already logged
                             Exit Sub
                         End If
 
-                        If SplitSystemTableMessage Is Nothing Then
+                        If GroundStationFrequencies Is Nothing Then
                             Exit Sub
                         End If
 
@@ -819,7 +817,7 @@ Module ReadHFDLSquitterDataModule
                         'save GroundStation name and frequencies
                         ReDim Preserve AddRecord.GroundStationData(UBound(AddRecord.GroundStationData) + 1)
                         AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).GroundStationName = GroundStationName
-                        AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = SplitSystemTableMessage
+                        AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = GroundStationFrequencies
 
                         'now find any other active frequencies listed in this squitter message.
                         'the PC-HFDL squitter message contains a listing of all active frequencies in the form "Active Frequencies (Hz)" and including the groundstation name and number of active frequencies 
@@ -832,8 +830,8 @@ Module ReadHFDLSquitterDataModule
                         While i <= UBound(SplitArray)
                             StartPosition = InStr(SplitArray(i), PCHFDLACTIVEFREQUENCIESTEXT)       'there may be more than one string containing a list of frequencies, find any other frequency lists. if none then exit
                             If StartPosition = 0 Then Exit While
-                            ReDim SplitSystemTableMessage(-1)
-                            ExtractPCHFDLGroundStationNameAndFrequencies(i, SplitArray, inMessageWithCRLF, GroundStationName, SplitSystemTableMessage)
+                            ReDim GroundStationFrequencies(-1)
+                            ExtractPCHFDLGroundStationNameAndFrequencies(i, SplitArray, inMessageWithCRLF, GroundStationName, GroundStationFrequencies)
                             If Len(GroundStationName) = 0 Then
                                 'errors already logged
                                 Exit Sub
@@ -842,11 +840,11 @@ Module ReadHFDLSquitterDataModule
                             ' As with dumphfdl, a later station with rejected frequencies is
                             ' skipped, while an empty name above discards everything collected
                             ' from this message.
-                            If SplitSystemTableMessage IsNot Nothing Then
+                            If GroundStationFrequencies IsNot Nothing Then
                                 'save GroundStation name and frequencies
                                 ReDim Preserve AddRecord.GroundStationData(UBound(AddRecord.GroundStationData) + 1)
                                 AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).GroundStationName = GroundStationName
-                                AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = SplitSystemTableMessage
+                                AddRecord.GroundStationData(UBound(AddRecord.GroundStationData)).Frequency = GroundStationFrequencies
                             End If
                             i += 1
                         End While
@@ -945,7 +943,7 @@ Module ReadHFDLSquitterDataModule
                 'Tue Dec 19 08:33:00 (2023) UTC  DB= 167  GND= LARS  Active freqs (Hz)-LARS 8825000.0 KHz 11396000.0 KHz 13354000.0 KHz 15025000.0 KHz 17916000.0 KHz   [ 5]
                 StartPosition = InStr(inArray(inIndex), "-")
                 GroundStationText = Trim(Left(inArray(inIndex), StartPosition - 1))
-                Dim JunkArray() As String
+                Dim CheckedFrequencies() As String
                 If Len(GroundStationText) = 0 Then
                     'no ground station name found. 
                     If LogBadDataPCHFDL Then
@@ -985,7 +983,7 @@ Module ReadHFDLSquitterDataModule
                 ' freqs are validated by ensuring that the frequencies shown in the incoming message for any given ground station are inline with the frequencies in the 
                 ' selected system table.
                 For j = 0 To SplitArray.Length - 2
-                    ' Trimmed values are written back, so the copy into JunkArray below gets
+                    ' Trimmed values are written back, so the copy into CheckedFrequencies below gets
                     ' trimmed text.
                     SplitArray(j) = Trim(SplitArray(j))
                     ' Only the length is tested, in kHz without decimals. "8825" and "17934"
@@ -1041,11 +1039,11 @@ Module ReadHFDLSquitterDataModule
                 End If
 
                 'the list of ground stations and associated frequencies is picked up by PopulateDataTables()
-                ReDim JunkArray(SplitArray.Length - 2)          'ignore last array element which follows the terminating KHz text in the message
+                ReDim CheckedFrequencies(SplitArray.Length - 2)          'ignore last array element which follows the terminating KHz text in the message
                 For i = 0 To SplitArray.Length - 2
-                    JunkArray(i) = SplitArray(i)
+                    CheckedFrequencies(i) = SplitArray(i)
                 Next
-                ReverseFrequencyOrder(JunkArray, outFrequencies)
+                ReverseFrequencyOrder(CheckedFrequencies, outFrequencies)
             End If
             'all done
         Catch ex As Exception
@@ -1062,12 +1060,12 @@ Module ReadHFDLSquitterDataModule
         ' Parses one MultiPSK datagram. ChrW(GS) separates the AVALMUFHEADER group from the
         ' squitter text. There is no outer Try here, so an exception not caught below reaches
         ' the catch in MonitorHFDLActiveFrequenciesData, which ends the receive loop.
-        Dim DumpHFDLReceiveMessage As String = ""
+        Dim ReceivedMessage As String = ""
         Dim SplitArray() As String = {}
         Dim SquitterMessageTime As Date = Date.MinValue
         Dim AVAL As New AVALHeaderStructure
         Dim DateStartPosition As Integer = 0
-        Dim PUFHeaderFound As Boolean = False
+        Dim MUFHeaderFound As Boolean = False
         Dim inMessageWithCRLF As String = ""
         Dim SystemTableMessage As String
         Dim GroundStationName As String = ""
@@ -1122,12 +1120,12 @@ Module ReadHFDLSquitterDataModule
             If Len(SplitArray(i)) > 0 Then
                 If InStr(SplitArray(i), "MUFHeader") > 0 Then
                     AVAL = ExtractAVALMUFHeader(SplitArray(i))
-                    PUFHeaderFound = True
+                    MUFHeaderFound = True
                     Exit For
                 End If
             End If
         Next
-        If Not PUFHeaderFound Then
+        If Not MUFHeaderFound Then
             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                 MainModule.WriteToBadDataOutputFile("MultiPSK" & " No AVALMUFHEADER in" & vbCrLf & inMessageWithCRLF, False)
             End SyncLock
@@ -1145,7 +1143,7 @@ Module ReadHFDLSquitterDataModule
             If DateStartPosition = 0 Then
                 Dim noVersionMsg As String = " No System Table version in"
                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                    MainModule.WriteToBadDataOutputFile("MultiPSK" & noVersionMsg & vbCrLf & vbCrLf & DumpHFDLReceiveMessage, False)
+                    MainModule.WriteToBadDataOutputFile("MultiPSK" & noVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
                 End SyncLock
                 Exit Sub
             Else
@@ -1159,20 +1157,20 @@ Module ReadHFDLSquitterDataModule
                     If FeedSystemTableVersion <> SystemTableVersionNumber Then
                         'feed version is not the same as user version
                         For i = 0 To UBound(SplitArray)
-                            DumpHFDLReceiveMessage = DumpHFDLReceiveMessage & SplitArray(i) & vbCrLf
+                            ReceivedMessage = ReceivedMessage & SplitArray(i) & vbCrLf
                         Next
                         Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                            MainModule.WriteToBadDataOutputFile("MultiPSK" & feedVersionMsg & vbCrLf & vbCrLf & DumpHFDLReceiveMessage, False)
+                            MainModule.WriteToBadDataOutputFile("MultiPSK" & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
                         End SyncLock
-                        DumpHFDLReceiveMessage = ""
+                        ReceivedMessage = ""
                     End If
                 Else
                     Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                        MainModule.WriteToBadDataOutputFile("MultiPSK" & feedVersionMsg & vbCrLf & vbCrLf & DumpHFDLReceiveMessage, False)
+                        MainModule.WriteToBadDataOutputFile("MultiPSK" & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
                     End SyncLock
-                    DumpHFDLReceiveMessage = ""
+                    ReceivedMessage = ""
                 End If
             End If
         Else
@@ -1241,7 +1239,7 @@ Module ReadHFDLSquitterDataModule
         Next
 
         ReceivedString = ""
-        DumpHFDLReceiveMessage = ""
+        ReceivedMessage = ""
 
         'add all this data to the HFDLMessages logfile
         For r = 0 To UBound(AddRecord.GroundStationData)
@@ -1256,13 +1254,13 @@ Module ReadHFDLSquitterDataModule
                         Exit Sub
                     End If
                 End If
-                DumpHFDLReceiveMessage = DumpHFDLReceiveMessage & ReceivedString & COMMA & AddRecord.GroundStationData(r).GroundStationName & COMMA & AddRecord.GroundStationData(r).Frequency(s) & vbCrLf
+                ReceivedMessage = ReceivedMessage & ReceivedString & COMMA & AddRecord.GroundStationData(r).GroundStationName & COMMA & AddRecord.GroundStationData(r).Frequency(s) & vbCrLf
             Next
         Next
-        If Len(DumpHFDLReceiveMessage) = 0 Then Exit Sub
-        DumpHFDLReceiveMessage = Left(DumpHFDLReceiveMessage, Len(DumpHFDLReceiveMessage) - 2)
+        If Len(ReceivedMessage) = 0 Then Exit Sub
+        ReceivedMessage = Left(ReceivedMessage, Len(ReceivedMessage) - 2)
         SyncLock MainModule.SyncLocks.WriteToHFDLLogFilesDatalock
-            MainModule.WriteToHFDLReceivedFrequenciesLogFile(DumpHFDLReceiveMessage)
+            MainModule.WriteToHFDLReceivedFrequenciesLogFile(ReceivedMessage)
         End SyncLock
 
         ' Only stations that passed validation reach this call; rejected later stations were

@@ -1202,22 +1202,22 @@ SkipFrequency:
     End Function
 
     Private Function CreateFeedDates(inFrequencies As String(), inOriginatingDate As DateTime) As String
-        Dim FeedFrequencies As String
+        Dim FeedDates As String
 
-        FeedFrequencies = ""
+        FeedDates = ""
 
         For CheckCount = 0 To inFrequencies.Length - 1
             ' Every frequency gets the same yyyyMMddHHmmss stamp. For a time of 14:05:09, the
             ' stamp ends in "140509".
-            FeedFrequencies = FeedFrequencies & inFrequencies(CheckCount) & "," & Format(inOriginatingDate, "yyyyMMddHHmmss") & ","
+            FeedDates = FeedDates & inFrequencies(CheckCount) & "," & Format(inOriginatingDate, "yyyyMMddHHmmss") & ","
         Next
-        Return (Left(FeedFrequencies, Len(FeedFrequencies) - 1))
+        Return (Left(FeedDates, Len(FeedDates) - 1))
     End Function
 
     Private Function CreateFinalFeedDates(ActiveFrequencyRow As DataRow) As String
-        Dim FeedFrequencies As String
+        Dim FeedDates As String
 
-        FeedFrequencies = ""
+        FeedDates = ""
 
         For CheckCount = 0 To MAXNUMBEROFFREQUENCIES - 1
             If ActiveFrequencyRow("Frequency" & CheckCount + 1) Is DBNull.Value Then
@@ -1225,9 +1225,9 @@ SkipFrequency:
             End If
             ' SORTReceivedAt holds the restored first-received time, so the stored stamp survives
             ' later squitters. It is parsed back with ParseExact in the same format.
-            FeedFrequencies = FeedFrequencies + (ActiveFrequencyRow("Frequency" & CheckCount + 1) & "," & Format(ActiveFrequencyRow("SORTReceivedAt" & CheckCount + 1), "yyyyMMddHHmmss") & ",")
+            FeedDates = FeedDates + (ActiveFrequencyRow("Frequency" & CheckCount + 1) & "," & Format(ActiveFrequencyRow("SORTReceivedAt" & CheckCount + 1), "yyyyMMddHHmmss") & ",")
         Next
-        Return (Left(FeedFrequencies, Len(FeedFrequencies) - 1))
+        Return (Left(FeedDates, Len(FeedDates) - 1))
     End Function
 
 End Module
