@@ -338,51 +338,47 @@ Public Module MainModule
             ActiveFrequencyArray(ColumnCtr).ColumnText = "Status"              ' Squitter? Timeout?
             ActiveFrequencyArray(ColumnCtr).Visible = True
             ActiveFrequencyArray(ColumnCtr).ContainsSortColumn = True
-            ' This reuses DEBUGPADDINGLENGTH (50) as a width, so changing that padding also
-            ' resizes these columns.
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
             ColumnCtr += 1
-            ' This literal spells out SORTCOLUMNNAMEPREFIX & "Status". It must stay in step with
-            ' that prefix to remain the sort companion of Status.
-            ActiveFrequencyArray(ColumnCtr).ColumnName = "SORTStatus"
+            ActiveFrequencyArray(ColumnCtr).ColumnName = SORTCOLUMNNAMEPREFIX & "Status"
             ActiveFrequencyArray(ColumnCtr).ColumnText = "Status"
             ActiveFrequencyArray(ColumnCtr).ColumnType = "INTEGER"
             ActiveFrequencyArray(ColumnCtr).Visible = False
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
             ColumnCtr += 1
             ActiveFrequencyArray(ColumnCtr).ColumnName = "FeedFrequencyData"
             ActiveFrequencyArray(ColumnCtr).ColumnText = "FeedFrequencyData"
             ActiveFrequencyArray(ColumnCtr).Visible = False
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
             ColumnCtr += 1
             ActiveFrequencyArray(ColumnCtr).ColumnName = "FeedDateData"
             ActiveFrequencyArray(ColumnCtr).ColumnText = "FeedDateData"
             ActiveFrequencyArray(ColumnCtr).Visible = False
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
             ColumnCtr += 1
             ActiveFrequencyArray(ColumnCtr).ColumnName = "Selected"
             ActiveFrequencyArray(ColumnCtr).ColumnText = "Selected"
             ActiveFrequencyArray(ColumnCtr).ColumnType = "BOOLEAN"
             ActiveFrequencyArray(ColumnCtr).Visible = False
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
             ColumnCtr += 1
             ActiveFrequencyArray(ColumnCtr).ColumnName = "HomeSquitter"
             ActiveFrequencyArray(ColumnCtr).ColumnText = "HomeSquitter"         ' Squitter is from a Home Ground Station
             ActiveFrequencyArray(ColumnCtr).ColumnType = "BOOLEAN"
             ActiveFrequencyArray(ColumnCtr).Visible = False
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
             ColumnCtr += 1
             ActiveFrequencyArray(ColumnCtr).ColumnName = "TimeOut"
             ActiveFrequencyArray(ColumnCtr).ColumnText = "TimeOut"            ' if no Squitter received within ?? minutes - set status = timeout
             ActiveFrequencyArray(ColumnCtr).ColumnType = "BOOLEAN"
             ActiveFrequencyArray(ColumnCtr).Visible = False
-            ActiveFrequencyArray(ColumnCtr).DefaultWidth = DEBUGPADDINGLENGTH
+            ActiveFrequencyArray(ColumnCtr).DefaultWidth = 50
 
         Catch ex As Exception
             Dim LocalErrorValue As String = ""
