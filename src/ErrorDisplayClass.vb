@@ -28,7 +28,7 @@ Public Class ErrorDisplayClass
     Public Sub ProcessErrorMessage(Optional FatalError As Boolean = True, Optional OutFilename As String = "", Optional DisplayMessage As Boolean = True)
         'Passing in an OutFilename appends the message to a Text file at that location
         Dim fullString As String = ""
-        fullString = ApplicationNameAndVersion & " - PROCESSING ERROR at " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC " & vbNewLine
+        fullString = ApplicationNameAndVersion & " - PROCESSING ERROR at " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC " & vbNewLine
         fullString = fullString & "Error " & ErrorMessage & vbNewLine
         fullString = fullString & OriginatingCode & vbNewLine
 

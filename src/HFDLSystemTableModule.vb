@@ -71,10 +71,10 @@ Module HFDLSystemTableModule
             Dim IsPC_HFDLSystemTable As Boolean = False
             Try
                 For i = 0 To SystemTableLines.Length - 1
-                    If InStr(SystemTableLines(i), "Latitude ") > 0 Then
+                    If InStr(SystemTableLines(i), SYSTEMTABLEPCHFDLLATITUDETEXT) > 0 Then
                         IsPC_HFDLSystemTable = True
                         Exit For
-                    ElseIf InStr(SystemTableLines(i), "lat = ") > 0 Then
+                    ElseIf InStr(SystemTableLines(i), SYSTEMTABLEDUMPHFDLLATITUDETEXT) > 0 Then
                         IsPC_HFDLSystemTable = False
                         Exit For
                     End If
@@ -96,15 +96,15 @@ Module HFDLSystemTableModule
                         For iLoop = 0 To LinesOfTextInFileLoaded - 1
                             ' Every Version line is checked, and the last numeric one sets
                             ' SystemTableVersionNumber. Any non-numeric one ends the program.
-                            If Left(SystemTableLines(iLoop), Len("Version ")) = "Version " Then
-                                SystemTableVersion = Trim(Mid(SystemTableLines(iLoop), Len("Version ") + 1))
+                            If Left(SystemTableLines(iLoop), Len(SYSTEMTABLEPCHFDLVERSIONTEXT)) = SYSTEMTABLEPCHFDLVERSIONTEXT Then
+                                SystemTableVersion = Trim(Mid(SystemTableLines(iLoop), Len(SYSTEMTABLEPCHFDLVERSIONTEXT) + 1))
                                 If IsNumeric(SystemTableVersion) Then
                                     SystemTableVersionNumber = SystemTableVersion
                                     VersionLine = True
                                 Else
                                     ErrorString = "System Table Version '" & SystemTableVersion & "' not numeric in '" & SystemTableFilename & "'" _
                                       & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                                    MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                                    MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                                     End
                                 End If
                                 VersionLine = True
@@ -113,7 +113,7 @@ Module HFDLSystemTableModule
                         If Not VersionLine Then
                             ErrorString = "No System Table Version found in '" & SystemTableFilename & "'" _
                                   & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                            MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                            MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                             End
                         End If
 
@@ -141,7 +141,7 @@ Module HFDLSystemTableModule
                                     Else
                                         ErrorString = "Ground Station Id '" & GroundStationId & "' is not numeric in '" & SystemTableFilename & "'" _
                                          & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                                        MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                                        MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                                         End
                                     End If
                                 End If
@@ -189,7 +189,7 @@ Module HFDLSystemTableModule
                                     Else
                                         ErrorString = "Station State/Country not found in " & SystemTableLines(iLoop) & "' in '" & SystemTableFilename & "'"
                                         ErrorString += vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                                        MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                                        MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                                         End
                                     End If
                                     ' The first Frequency line is expected six lines below the
@@ -249,15 +249,15 @@ Module HFDLSystemTableModule
                         End If
                     Next
                     For iLoop = 0 To LinesOfTextInFileLoaded - 1
-                        If Left(SystemTableLines(iLoop), Len("version = ")) = "version = " Then
-                            SystemTableVersion = Trim(Mid(SystemTableLines(iLoop), Len("version = ") + 1))
+                        If Left(SystemTableLines(iLoop), Len(SYSTEMTABLEDUMPHFDLVERSIONTEXT)) = SYSTEMTABLEDUMPHFDLVERSIONTEXT Then
+                            SystemTableVersion = Trim(Mid(SystemTableLines(iLoop), Len(SYSTEMTABLEDUMPHFDLVERSIONTEXT) + 1))
                             If IsNumeric(SystemTableVersion) Then
                                 SystemTableVersionNumber = SystemTableVersion
                                 VersionFound = True
                             Else
                                 ErrorString = "System Table Version '" & SystemTableVersion & "' not numeric in '" & SystemTableFilename & "'" _
                                                  & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                                MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                                MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                                 End
                             End If
                         End If
@@ -265,7 +265,7 @@ Module HFDLSystemTableModule
                     If Not VersionFound Then
                         ErrorString = "No System Table Version found in '" & SystemTableFilename & "'" _
                                                             & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                        MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                        MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                         End
                     End If
                 Catch ex As Exception
@@ -295,7 +295,7 @@ Module HFDLSystemTableModule
                                         Else
                                             ErrorString = "Ground Station Id '" & GroundStationId & "' is not numeric in '" & SystemTableFilename & "'" _
                                                 & vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                                            MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                                            MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                                             End
                                         End If
                                         ReDim Preserve SystemTable(SystemTable.Length)
@@ -357,7 +357,7 @@ Module HFDLSystemTableModule
                                                     Else
                                                         ErrorString = "Station State/Country not found in " & SystemTableLines(k) & "' in '" & SystemTableFilename & "'"
                                                         ErrorString += vbCrLf & "Fatal Error. HFDLActiveFrequencies will terminate"
-                                                        MsgBox(ErrorString, MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+                                                        MsgBox(ErrorString, MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
                                                         End
                                                     End If
                                                 End If
@@ -494,7 +494,7 @@ Module HFDLSystemTableModule
         WorkingTime = WorkingTime.ToUniversalTime
         DayWithSuffix = getNumberWithSuffix(WorkingTime.Day)
         LocalTimes += "Time now = " & Format(Now.ToUniversalTime, "ddd MMM ") _
-                        & DayWithSuffix & " @ " & Format(Now.ToUniversalTime, "HH:mm") & " UTC" _
+                        & DayWithSuffix & " @ " & Format(Now.ToUniversalTime, TIMEFORMATHOURSMINS) & " UTC" _
                         & vbCrLf & vbCrLf
 
 
@@ -515,7 +515,7 @@ Module HFDLSystemTableModule
                 DayWithSuffix = getNumberWithSuffix(TimeInTimeZone.Day)
                 TempString += "Local time = " & Format(TimeInTimeZone, "ddd MMM ")
                 TempString += DayWithSuffix & " @ "
-                TempString += Format(TimeInTimeZone, "HH:mm")
+                TempString += Format(TimeInTimeZone, TIMEFORMATHOURSMINS)
                 ' Padding names to 30 characters lines up the time column.
                 LocalTimes += StationName.PadRight(30) & TempString & vbCrLf
 

@@ -54,7 +54,7 @@ Partial Public Class MainForm
 
       ' This runs after the widths are restored, so the hiding wins over DisplayAllColumns.
       ' Columns Frequency4 and ReceivedAt4 must exist.
-      If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYFREQUENCY" Then
+      If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT Then
         For Count = 2 To MAXNUMBEROFFREQUENCIES
           ActiveFrequencyDataGrid.Columns.Item("Frequency" & Count).Visible = False
           ActiveFrequencyDataGrid.Columns.Item("ReceivedAt" & Count).Visible = False
@@ -87,7 +87,7 @@ Partial Public Class MainForm
       ' AcceptChanges marks every row Unchanged.
       DisplayDataTable.Clear()
 
-      If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+      If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
         DisplayDataTable.Merge(DisplayDataTableByGroundStation)
         CheckHomeSquitters()
         CheckGroundStationTimeOut(False)
@@ -128,7 +128,7 @@ Partial Public Class MainForm
         ' With it on, the error is logged and the refresh stops.
         If DebugRefreshActiveFrequencyDisplay = True Then
           SyncLock SyncLocks.WriteToDebugDataFileDatalock
-            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 1 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 1 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
           End SyncLock
           Exit Sub
         End If
@@ -145,7 +145,7 @@ Partial Public Class MainForm
       Catch ex As Exception
         If DebugRefreshActiveFrequencyDisplay = True Then
           SyncLock SyncLocks.WriteToDebugDataFileDatalock
-            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 2 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 2 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
           End SyncLock
           Exit Sub
         End If
@@ -159,7 +159,7 @@ Partial Public Class MainForm
 
         If DebugRefreshActiveFrequencyDisplay = True Then
           SyncLock SyncLocks.WriteToDebugDataFileDatalock
-            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 3 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 3 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
           End SyncLock
           Exit Sub
         End If
@@ -190,7 +190,7 @@ Partial Public Class MainForm
             Catch ex As Exception
               If DebugRefreshActiveFrequencyDisplay = True Then
                 SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                  WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 4 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                  WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 4 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
                 End SyncLock
                 Exit Sub
               End If
@@ -203,7 +203,7 @@ Partial Public Class MainForm
         Catch ex As Exception
           If DebugRefreshActiveFrequencyDisplay = True Then
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-              WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 5 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+              WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 5 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
             End SyncLock
           End If
         End Try
@@ -243,7 +243,7 @@ Partial Public Class MainForm
         If DebugRefreshActiveFrequencyDisplay = True Then
 
           SyncLock SyncLocks.WriteToDebugDataFileDatalock
-            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 6 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+            WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 6 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
           End SyncLock
           Exit Sub
         End If
@@ -253,14 +253,14 @@ Partial Public Class MainForm
 
       If DebugOtherEventsProcessTime = True Then
         SyncLock SyncLocks.WriteToDebugDataFileDatalock
-          WriteToDebugOutputFile("RefreshActiveFrequencyDisplay process time".PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartProcessTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+          WriteToDebugOutputFile("RefreshActiveFrequencyDisplay process time".PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(StartProcessTime.ToUniversalTime, FULLDATETIMESTAMP) & " To " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
         End SyncLock
       End If
 
     Catch ex As Exception
       If DebugRefreshActiveFrequencyDisplay = True Then
         SyncLock SyncLocks.WriteToDebugDataFileDatalock
-          WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 9 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+          WriteToDebugOutputFile("RefreshActiveFrequencyDisplay - Error 9 - " & ex.Message & vbCrLf & LogMessage & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
         End SyncLock
         Exit Sub
       End If
@@ -359,7 +359,7 @@ Partial Public Class MainForm
 
     Catch ex As Exception
       SyncLock SyncLocks.WriteToDebugDataFileDatalock
-        WriteToDebugOutputFile("ReadHFDLActiveFrequenciesDataBackgroundWorker_ProgressChanged - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime, " yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+        WriteToDebugOutputFile("ReadHFDLActiveFrequenciesDataBackgroundWorker_ProgressChanged - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime, FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
       End SyncLock
     End Try
 
@@ -397,7 +397,7 @@ Partial Public Class MainForm
 
     If My.Settings.PromptOnExit Then
 
-      If MsgBox("Do you want to Exit?", vbYesNo, "HFDL Active Frequencies v2.0.14") = vbNo Then
+      If MsgBox("Do you want to Exit?", vbYesNo, APPLICATIONNAMEANDVERSION) = vbNo Then
         Exit Sub
       End If
     End If

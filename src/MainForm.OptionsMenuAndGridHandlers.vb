@@ -181,7 +181,7 @@ Partial Public Class MainForm
                             If Microsoft.VisualBasic.Left(ActiveFrequencyDataGrid.Columns(ColumnNumber).Name, Len(ActiveFrequencyColumnName)) = ActiveFrequencyColumnName Then
 
                                 ' if displayed by Ground Station
-                                If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                                If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
                                     If My.Settings.DataGridDisplayDateColumns = True Then
                                         ActiveFrequencyDataGrid.Columns(ColumnNumber).Visible = True
                                     Else
@@ -215,7 +215,7 @@ Partial Public Class MainForm
                             If My.Settings.DisplayFullGroundStationNames = True Then
 
                                 ' in both tables (although we only display one of them)
-                                If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                                If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
                                     ' Only the table for the current display format is updated. A row
                                     ' with no matching SystemTable entry keeps its current display
                                     ' name.
@@ -249,7 +249,7 @@ Partial Public Class MainForm
                                     Next
                                 End If
                             Else
-                                If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                                If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
                                     For Each DataRow In DisplayDataTableByGroundStation.Rows
                                         ' Short names copy the plain GroundStationName back, which
                                         ' removes any country added earlier.
@@ -280,11 +280,11 @@ Partial Public Class MainForm
                         ' Precedence is date-and-time, then day-and-time, then time. "dd\/HH:mm"
                         ' shows day of month, a slash, then 24-hour time, e.g. 07/14:05.
                         If My.Settings.DataGridDisplayDateAndTime = True Then
-                            ReceivedFormat = "yyyyMMdd HH:mm:ss"
+                            ReceivedFormat = APPDATEANDTIMEFORMATWITHSPACE
                         ElseIf My.Settings.DataGridDisplayDayAndTime = True Then
                             ReceivedFormat = "dd\/HH:mm"
                         ElseIf My.Settings.DataGridDisplayTime = True Then
-                            ReceivedFormat = "HH:mm"
+                            ReceivedFormat = TIMEFORMATHOURSMINS
                         Else
                             ' The loops below still run after this message, with ReceivedFormat
                             ' unchanged.
@@ -293,7 +293,7 @@ Partial Public Class MainForm
                         ' The listener writes these rows under the same lock.
                         SyncLock MainModule.SyncLocks.DatatableDataLock
                             ' if display by ground station grid
-                            If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                            If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
                                 ' Display strings are rebuilt from the SORT* columns, never from
                                 ' themselves, so switching formats repeatedly does not compound. A
                                 ' null SORT value leaves its display column as it was.
@@ -382,14 +382,14 @@ Partial Public Class MainForm
 
         ' Every debug file write in this handler takes WriteToDebugDataFileDatalock.
         SyncLock (MainModule.SyncLocks.WriteToDebugDataFileDatalock)
-            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError @ " + Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") + " UTC", False)
+            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError @ " + Format(Now.ToUniversalTime, FULLDATETIMESTAMP) + " UTC", False)
         End SyncLock
 
         ' cancel data grid error or it keeps popping up
         e.Cancel = True
 
         SyncLock (MainModule.SyncLocks.WriteToDebugDataFileDatalock)
-            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - after e.Cancel @ " + Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") + " UTC", False)
+            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - after e.Cancel @ " + Format(Now.ToUniversalTime, FULLDATETIMESTAMP) + " UTC", False)
         End SyncLock
 
         Message = ""
@@ -413,7 +413,7 @@ Partial Public Class MainForm
         ' match the table order.
         Message += " Row = " + CStr(e.RowIndex) + " GroundStation = " & DisplayDataTable.Rows(e.RowIndex)("GroundStationName") & " Column = " & e.ColumnIndex & " " & DisplayDataTable.Rows(e.RowIndex)(e.ColumnIndex)
         SyncLock (MainModule.SyncLocks.WriteToDebugDataFileDatalock)
-            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - " + Message + vbNewLine + " after ThrowException @ " + Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") + " UTC", False)
+            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - " + Message + vbNewLine + " after ThrowException @ " + Format(Now.ToUniversalTime, FULLDATETIMESTAMP) + " UTC", False)
         End SyncLock
 
         ' throw exception to join mousedown event to
@@ -423,7 +423,7 @@ Partial Public Class MainForm
         DataGridDataError = True
 
         SyncLock (MainModule.SyncLocks.WriteToDebugDataFileDatalock)
-            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - after ThrowException @ " + Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") + " UTC", False)
+            WriteToDebugOutputFile("ActiveFrequencyDataGrid_DataError - after ThrowException @ " + Format(Now.ToUniversalTime, FULLDATETIMESTAMP) + " UTC", False)
         End SyncLock
 
     End Sub
@@ -470,7 +470,7 @@ Partial Public Class MainForm
                     End If
 
 
-                    If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                    If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
 
                         ' find the current selected row if any and get its ground station
                         DataRows = DisplayDataTableByGroundStation.Select("Selected = True")
@@ -510,7 +510,7 @@ Partial Public Class MainForm
                     ' if the event location has a different ground station, select its row in the database
                     If ActiveFrequencyRowGroundStationId <> SelectedRowGroundStationId Or ActiveFrequencyRowFrequency <> SelectedRowFrequency Then
 
-                        If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+                        If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
                             ' set the selected row value
                             ActiveFrequencyDataGrid.Rows(ActiveFrequencyRow).Cells("Selected").Value = True
 

@@ -63,11 +63,11 @@ Partial Public Class MainForm
                 DataGridColumns = ColumnList.ToArray
 
 
-                CurrentDateTime = Format(Now().ToUniversalTime, "yyyyMMddHHmmss")
+                CurrentDateTime = Format(Now().ToUniversalTime, APPDATEANDTIMEFORMATNOCOLON)
 
 
-                CSVFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & "HFDLActiveFrequencies_SavedDataGrid_" & CurrentDateTime & ".csv"
-                DataGridFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & "HFDLActiveFrequencies_SavedDataGrid_" & CurrentDateTime & ".log"
+                CSVFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESLOGSAVEDDATAGRIDFILENAMETEXT & "_" & CurrentDateTime & ".csv"
+                DataGridFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESLOGSAVEDDATAGRIDFILENAMETEXT & "_" & CurrentDateTime & ".log"
 
 
                 CSVWriter = My.Computer.FileSystem.OpenTextFileWriter(CSVFileName, True, System.Text.Encoding.Default)
@@ -107,7 +107,7 @@ Partial Public Class MainForm
                             CurrentLineLength = Len(CType(ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value, String))
                             If DataGridColumns(DC).DisplayLength < CurrentLineLength Then DataGridColumns(DC).DisplayLength = CurrentLineLength
 
-                        ElseIf Strings.Left(DataGridColumns(DC).ColumnName, 4) = "SORT" Then
+                        ElseIf Strings.Left(DataGridColumns(DC).ColumnName, 4) = SORTCOLUMNNAMEPREFIX Then
 
                             CurrentLine += ActiveFrequencyDataGrid.Rows(ROWLOOP).Cells(DataGridColumns(DC).ColumnIndex).Value & Chr(TAB)
 
@@ -137,7 +137,7 @@ Partial Public Class MainForm
 
                 If DebugOtherEventsProcessTime Then
                     SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                        WriteToDebugOutputFile("SavedDataGridContents csv".PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                        WriteToDebugOutputFile("SavedDataGridContents csv".PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                     End SyncLock
                 End If
 
@@ -288,7 +288,7 @@ Partial Public Class MainForm
 
         If DebugOtherEventsProcessTime Then
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                WriteToDebugOutputFile("SavedDataGridContents txt".PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("SavedDataGridContents txt".PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(BeginTime.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End SyncLock
         End If
 
@@ -369,7 +369,7 @@ Partial Public Class MainForm
             End If
 
 
-            If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+            If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
 
                 For Each TableLine In DisplayDataTableByGroundStation.Rows
 
@@ -399,7 +399,7 @@ Partial Public Class MainForm
                             ChangeMade = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                             End SyncLock
                         End If
                     End If
@@ -435,7 +435,7 @@ Partial Public Class MainForm
                             ChangeMade = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(TableLine("GroundStationName") & " squitter timed-out after " & My.Settings.HomeSquitterTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                             End SyncLock
                         End If
                     End If
@@ -452,7 +452,7 @@ Partial Public Class MainForm
             ' Errors here are only logged, with no error dialog, so a periodic check never
             ' interrupts the user.
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                WriteToDebugOutputFile("CheckHomeSquitters Error - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("CheckHomeSquitters Error - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End SyncLock
 
         End Try

@@ -88,17 +88,17 @@ Partial Public Class MainForm
         If My.Settings.InputPortNumber <= 0 Then
             ' Each check returns before any timer, database or worker is started, so a failed
             ' check leaves nothing running.
-            MsgBox("You must set an input port in Options > Miscellaneous Settings", MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+            MsgBox("You must set an input port in Options > Miscellaneous Settings", MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
             Exit Sub
         End If
 
         If Directory.Exists(My.Settings.WriteToLogOutputFolderName) = False Then
-            MsgBox("You must set a directory/folder for output logs in Options > Log Files", MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+            MsgBox("You must set a directory/folder for output logs in Options > Log Files", MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
             Exit Sub
         End If
 
         If File.Exists(My.Settings.HFDLSystemTableFilename) = False Then
-            MsgBox("You must define the location Of your HFDL System Table in Options > Files and Folders > Others", MsgBoxStyle.Critical, "HFDL Active Frequencies v2.0.14")
+            MsgBox("You must define the location Of your HFDL System Table in Options > Files and Folders > Others", MsgBoxStyle.Critical, APPLICATIONNAMEANDVERSION)
             Exit Sub
         End If
 
@@ -157,7 +157,7 @@ Partial Public Class MainForm
 
         ' The ini file is expected beside the executable. If it is absent, the whole method does
         ' nothing and all settings keep their defaults.
-        Source = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar & "HFDLActiveFrequencies.ini"
+        Source = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESINI
 
         ' Catches failures outside the two inner blocks, such as checking for the file.
         Try
@@ -206,7 +206,7 @@ Partial Public Class MainForm
                             If FoundIt = False Then
                                 ' End stops the process at once, without closing forms or running
                                 ' further code. Every End in this method behaves this way.
-                                MsgBox("Section " & AllConfigurationData(Index) & " In ReadHFDLActiveFrequenciesConfigurationFile.ini configuration file is not valid.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                MsgBox("Section " & AllConfigurationData(Index) & " In ReadHFDLActiveFrequenciesConfigurationFile.ini configuration file is not valid.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                 End
                             End If
                         End If
@@ -248,7 +248,7 @@ Partial Public Class MainForm
                             ' Values are compared upper-cased, so "true", "True" and "TRUE" are
                             ' all accepted, and CBool can then convert them.
                             If Not (UCase(CFData(1)) = "TRUE" Or UCase(CFData(1)) = "FALSE") Then
-                                MsgBox("Setting " & ConfigurationData(Index) & " should be True Or False", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                MsgBox("Setting " & ConfigurationData(Index) & " should be True Or False", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                 End
                             End If
                         Next
@@ -265,7 +265,7 @@ Partial Public Class MainForm
                                 Case INISETTINGSAUTOSTART
                                     AutoStart = CBool(CFData(1))
                                 Case Else
-                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [USERSETTINGS]", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [USERSETTINGS]", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                     End
                             End Select
 
@@ -287,7 +287,7 @@ Partial Public Class MainForm
 
                             CFData = Split(ConfigurationData(Index), "=")
                             If Not (UCase(CFData(1)) = "TRUE" Or UCase(CFData(1)) = "FALSE") Then
-                                MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                 End
                             End If
                         Next
@@ -306,7 +306,7 @@ Partial Public Class MainForm
                                 Case INISETTINGSLOGBADDATAMULTIPSK
                                     LogBadDataMultiPSK = CBool(CFData(1))
                                 Case Else
-                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [LOGBADDATASETTINGS]", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [LOGBADDATASETTINGS]", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                     End
                             End Select
 
@@ -328,7 +328,7 @@ Partial Public Class MainForm
 
                             CFData = Split(ConfigurationData(Index), "=")
                             If Not (UCase(CFData(1)) = "TRUE" Or UCase(CFData(1)) = "FALSE") Then
-                                MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                 End
                             End If
                         Next
@@ -357,7 +357,7 @@ Partial Public Class MainForm
                                 Case INISETTINGSDEBUGMULTIPSK
                                     DebugMultiPSK = CBool(CFData(1))
                                 Case Else
-                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [DEBUGSETTINGS]", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [DEBUGSETTINGS]", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                     End
                             End Select
 
@@ -384,27 +384,27 @@ Partial Public Class MainForm
                             Select Case CFData(0)
                                 Case INISETTINGSRESETALLSETTINGS
                                     If Not (UCase(CFData(1)) = "TRUE" Or UCase(CFData(1)) = "FALSE") Then
-                                        MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                        MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                         End
                                     Else
                                         ' If the user answers No, loading carries on with the
                                         ' remaining sections.
                                         If CBool(CFData(1)) = True Then
                                             Dim Result As MsgBoxResult
-                                            Result = MsgBox("Are you sure you want to reset all your settings?", MsgBoxStyle.YesNo, "HFDL Active Frequencies v2.0.14")
+                                            Result = MsgBox("Are you sure you want to reset all your settings?", MsgBoxStyle.YesNo, APPLICATIONNAMEANDVERSION)
                                             If Result = MsgBoxResult.Yes Then
                                                 ' Save makes the reset persist, and End stops before
                                                 ' anything else runs. While the setting stays True,
                                                 ' the prompt appears on every start.
                                                 My.Settings.Reset()
                                                 My.Settings.Save()
-                                                MsgBox("All settings Reset." & vbCrLf & "Disable the RESETALLSETTINGS from your HFDLActiveFrequencies.ini file.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                                MsgBox("All settings Reset." & vbCrLf & "Disable the RESETALLSETTINGS from your HFDLActiveFrequencies.ini file.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                                 End
                                             End If
                                         End If
                                     End If
                                 Case Else
-                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [RESETSETTINGS]", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [RESETSETTINGS]", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                     End
                             End Select
 
@@ -426,7 +426,7 @@ Partial Public Class MainForm
 
                             CFData = Split(ConfigurationData(Index), "=")
                             If Not (UCase(CFData(1)) = "TRUE" Or UCase(CFData(1)) = "FALSE") Then
-                                MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                MsgBox("Setting " & ConfigurationData(Index) & " should be TRUE or FALSE", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                 End
                             End If
                         Next
@@ -448,10 +448,10 @@ Partial Public Class MainForm
                                     If CBool(CFData(1)) = True Then
                                         ' The time zone file must sit beside the executable, or
                                         ' the program ends instead of running without local times.
-                                        If File.Exists(My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar & "HFDL_Ground_Station_TimeZones.txt") = True Then
+                                        If File.Exists(My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar & HFDLGROUNDSTATIONSTIMEZONEFILENAMETEXT) = True Then
                                             MainModule.DisplayGroundStationLocalTimes = CBool(CFData(1))
                                         Else
-                                            MsgBox("To use the 'DISPLAYGROUNDSTATIONLOCALTIMES' setting you must a file named 'HFDL_Ground_Station_TimeZones.txt' in the same directory as the HFDLActiveFrequencies executable.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                            MsgBox("To use the 'DISPLAYGROUNDSTATIONLOCALTIMES' setting you must a file named 'HFDL_Ground_Station_TimeZones.txt' in the same directory as the HFDLActiveFrequencies executable.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                             End
                                         End If
                                     End If
@@ -464,7 +464,7 @@ Partial Public Class MainForm
                                         TestSomething2 = CBool(CFData(1))
                                     End If
                                 Case Else
-                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [STUARTSSETTINGS]", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                                    MsgBox("Unknown setting '" & CFData(0) & "' in section [STUARTSSETTINGS]", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                                     End
                             End Select
 

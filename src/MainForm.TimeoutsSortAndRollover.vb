@@ -76,9 +76,9 @@ Partial Public Class MainForm
                             ' If the array has no "Timeout" entry, Timeout is still set but Status
                             ' and SORTStatus keep their old values.
                             For StatusPosition = 0 To GroundStationStatusArray.Length - 1
-                                If GroundStationStatusArray(StatusPosition) = "Timeout" Then
+                                If GroundStationStatusArray(StatusPosition) = GROUNDSTATIONSTATUSTIMEOUTTEXT Then
                                     GroundStationRow("SORTStatus") = StatusPosition
-                                    GroundStationRow("Status") = "Timeout"
+                                    GroundStationRow("Status") = GROUNDSTATIONSTATUSTIMEOUTTEXT
                                     Exit For
                                 End If
                             Next
@@ -86,7 +86,7 @@ Partial Public Class MainForm
                             DataChanged = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(GroundStationRow("GroundStationName") & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(GroundStationRow("GroundStationName") & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime(), FULLDATETIMESTAMP) & " UTC", False)
                                 ' Skips the reset below so the row stays timed out. Leaving the
                                 ' SyncLock block this way still releases the lock.
                                 Continue For
@@ -167,9 +167,9 @@ Partial Public Class MainForm
                         If DateDiff(DateInterval.Second, CurrentUTCTime, Date.Now.ToUniversalTime(), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) > My.Settings.GroundStationTimeout * 60 Then
                             FrequencyRow("Timeout") = True
                             For StatusPosition = 0 To GroundStationStatusArray.Length - 1
-                                If GroundStationStatusArray(StatusPosition) = "Timeout" Then
+                                If GroundStationStatusArray(StatusPosition) = GROUNDSTATIONSTATUSTIMEOUTTEXT Then
                                     FrequencyRow("SORTStatus") = StatusPosition
-                                    FrequencyRow("Status") = "Timeout"
+                                    FrequencyRow("Status") = GROUNDSTATIONSTATUSTIMEOUTTEXT
                                     Exit For
                                 End If
                             Next
@@ -177,7 +177,7 @@ Partial Public Class MainForm
                             DataChanged = True
 
                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                WriteToDebugOutputFile(CStr(FrequencyRow("GroundStationName") & " frequency " & CStr(FrequencyRow("Frequency1")) & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                                WriteToDebugOutputFile(CStr(FrequencyRow("GroundStationName") & " frequency " & CStr(FrequencyRow("Frequency1")) & " data timed-out after " & My.Settings.GroundStationTimeout & " minutes at ").PadRight(DEBUGPADDINGLENGTH) & Format(Now.ToUniversalTime(), FULLDATETIMESTAMP) & " UTC", False)
                                 Continue For
                             End SyncLock
 
@@ -214,7 +214,7 @@ Partial Public Class MainForm
             ColumnName = ActiveFrequencyDataGrid.Columns(e.ColumnIndex).Name
 
             ' Check whether this column is currently sorted, if it is then change sort direction else save current sort column and change the sort column and direction
-            If CurrentSortedColumnName = ColumnName Or CurrentSortedColumnName = "SORT" & ColumnName Then
+            If CurrentSortedColumnName = ColumnName Or CurrentSortedColumnName = SORTCOLUMNNAMEPREFIX & ColumnName Then
                 If CurrentSortedDirection = ListSortDirection.Ascending Then
                     CurrentSortedDirection = ListSortDirection.Descending
                 Else
@@ -236,7 +236,7 @@ Partial Public Class MainForm
                 CurrentSortedColumnIndex = e.ColumnIndex
 
                 ' Change the sort field of this datagrid column being sorted to its SORT version if it has one
-                If ActiveFrequencyArray(e.ColumnIndex).ContainsSortColumn Then CurrentSortedColumnName = "SORT" & ColumnName
+                If ActiveFrequencyArray(e.ColumnIndex).ContainsSortColumn Then CurrentSortedColumnName = SORTCOLUMNNAMEPREFIX & ColumnName
             End If
 
             ' Holds the same lock as the refresh timer, so a click refresh cannot interleave with
@@ -297,25 +297,25 @@ Partial Public Class MainForm
 
                     ' The filename is set before the header line is written so that the header
                     ' lands in the new day's file.
-                    HFDLActiveFrequenciesDebugFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLActiveFrequencies_Debug_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                    HFDLActiveFrequenciesDebugFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESDEBUGFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
-                    WriteToDebugOutputFile("Created at HFDLActiveFrequencies application start @ " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & " using HFDL Active Frequencies v2.0.14", False)
+                    WriteToDebugOutputFile("Created at HFDLActiveFrequencies application start @ " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & " using " & APPLICATIONNAMEANDVERSION, False)
 
                 End SyncLock
 
                 SyncLock SyncLocks.WriteToBadDataFileDatalock
 
                     ' WriteToBadDataOutput output file
-                    HFDLActiveFrequenciesBadDataFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLActiveFrequencies_BadData_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                    HFDLActiveFrequenciesBadDataFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESBADDATAFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
-                    WriteToBadDataOutputFile("Created at HFDLActiveFrequencies application start @ " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & " using HFDL Active Frequencies v2.0.14", False)
+                    WriteToBadDataOutputFile("Created at HFDLActiveFrequencies application start @ " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & " using " & APPLICATIONNAMEANDVERSION, False)
 
                     ' The received and active log names are set under the bad data lock, so code
                     ' that reads them must take that lock.
-                    HFDLReceivedFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLReceivedFrequencies_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                    HFDLReceivedFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLRECEIVEDFREQUENCIESLOGFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
                     ' Create main log files
-                    HFDLActiveFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLActiveFrequencies_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                    HFDLActiveFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESLOGFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
                 End SyncLock
 
@@ -335,25 +335,25 @@ Partial Public Class MainForm
 
                         ' The filename is set before the header line is written so that the header
                         ' lands in the new day's file.
-                        HFDLActiveFrequenciesDebugFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLActiveFrequencies_Debug_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                        HFDLActiveFrequenciesDebugFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESDEBUGFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
-                        WriteToDebugOutputFile("Created at " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & " using HFDL Active Frequencies v2.0.14", False)
+                        WriteToDebugOutputFile("Created at " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & " using " & APPLICATIONNAMEANDVERSION, False)
 
                     End SyncLock
 
                     SyncLock SyncLocks.WriteToBadDataFileDatalock
 
                         ' WriteToBadDataOutput output file
-                        HFDLActiveFrequenciesBadDataFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLActiveFrequencies_BadData_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                        HFDLActiveFrequenciesBadDataFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESBADDATAFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
-                        WriteToBadDataOutputFile("Created at " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & " using HFDL Active Frequencies v2.0.14", False)
+                        WriteToBadDataOutputFile("Created at " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & " using " & APPLICATIONNAMEANDVERSION, False)
 
                         ' The received and active log names are set under the bad data lock, so
                         ' code that reads them must take that lock.
-                        HFDLReceivedFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLReceivedFrequencies_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                        HFDLReceivedFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLRECEIVEDFREQUENCIESLOGFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
                         ' Create main log files
-                        HFDLActiveFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & "HFDLActiveFrequencies_" & Format(Now.ToUniversalTime(), "yyyyMMdd") & ".txt"
+                        HFDLActiveFrequenciesLogFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESLOGFILENAMETEXT & "_" & Format(Now.ToUniversalTime(), APPDATEFORMAT) & ".txt"
 
                     End SyncLock
 
@@ -368,7 +368,7 @@ Partial Public Class MainForm
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
                 ' Errors are only logged, so a failed rollover is attempted again on the next
                 ' timer tick.
-                WriteToDebugOutputFile("Error CurrentLogFileDay=" & CurrentLogFileDay & " " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss"), False)
+                WriteToDebugOutputFile("Error CurrentLogFileDay=" & CurrentLogFileDay & " " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE), False)
             End SyncLock
 
         End Try
@@ -393,7 +393,7 @@ Partial Public Class MainForm
 
         ' The title clock is updated only on these ticks, so it lags real time by up to one
         ' interval.
-        Me.Text = "HFDL Active Frequencies v2.0.14 © dradatro 2025 (" & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & " UTC)"
+        Me.Text = APPLICATIONNAMEANDVERSION & " © dradatro 2025 (" & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & " UTC)"
 
         ' Refresh the display
         SyncLock SyncLocks.DatatableDataLock

@@ -74,7 +74,7 @@ Partial Public Class MainForm
 
         StatusToolStripLabel.Text = ""
         ErrorToolStripLabel.Text = ""
-        Me.Text = "HFDL Active Frequencies v2.0.14" & " " & ChrW(&HA9) & " dradatro " & "2025"
+        Me.Text = APPLICATIONNAMEANDVERSION & " " & ChrW(&HA9) & " dradatro " & "2025"
 
         '================================================================================
         'Load Main Form and dataTable Settings with values saved last time program closed
@@ -93,12 +93,12 @@ Partial Public Class MainForm
             Me.Width = FormSettings.FormWidth
         End If
 
-        ErrorDisplay.SetApplicationNameAndVersion("HFDL Active Frequencies v2.0.14")
+        ErrorDisplay.SetApplicationNameAndVersion(APPLICATIONNAMEANDVERSION)
 
         ' The program stops here with End if the SQLite library is not beside the executable,
         ' before any settings or tables are loaded.
         If Not File.Exists(My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar & REQUIREDSQLITEDLL) Then
-            MsgBox("'System.Data.SQLite.dll' does not exist in the same folder as this executable", vbCritical, "HFDL Active Frequencies v2.0.14")
+            MsgBox("'System.Data.SQLite.dll' does not exist in the same folder as this executable", vbCritical, APPLICATIONNAMEANDVERSION)
             End
         End If
 
@@ -116,7 +116,7 @@ Partial Public Class MainForm
             UserMessageToolStripLabel.Text = ""
             MsgBox("You must define the input port where the HFDL messages will arrive." & vbCrLf _
                  & "Use Options > Miscellaneous Settings to define the port number. " _
-                 & "Then Exit and restart application.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                 & "Then Exit and restart application.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
             MissingSetting = True
 
         End If
@@ -126,7 +126,7 @@ Partial Public Class MainForm
             UserMessageToolStripLabel.Text = ""
             MsgBox("You must define a Folder for holding log files." & vbCrLf _
                  & "Use Options > Log Files - to set folder. " & vbCrLf _
-                 & "Then Exit and restart application.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                 & "Then Exit and restart application.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
             MissingSetting = True
         Else
             ' An empty folder name and a folder that no longer exists are reported with different
@@ -136,7 +136,7 @@ Partial Public Class MainForm
                 UserMessageToolStripLabel.Text = ""
                 MsgBox("Existing log folder '" & My.Settings.WriteToLogOutputFolderName & " does not exist." & vbCrLf _
                      & "Use Options > Log Files - To Set log folder. " & vbCrLf _
-                     & "Then Exit And restart application.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                     & "Then Exit And restart application.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                 MissingSetting = True
             End If
         End If
@@ -146,7 +146,7 @@ Partial Public Class MainForm
             UserMessageToolStripLabel.Text = ""
             MsgBox("You must define the location of the HFDL System Table." & vbCrLf _
                  & "Use Options > Files And Folders > Others - To Set System Table filename. " & vbCrLf _
-                 & "Then Exit And restart application.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                 & "Then Exit And restart application.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
             MissingSetting = True
         Else
             If Not File.Exists(My.Settings.HFDLSystemTableFilename) Then
@@ -154,7 +154,7 @@ Partial Public Class MainForm
                 UserMessageToolStripLabel.Text = ""
                 MsgBox("Existing HFDLSystem Table '" & My.Settings.HFDLSystemTableFilename & "' does not exist." & vbCrLf _
                      & "Use Options > Files and Folders > Others - to set System Table filename. " & vbCrLf _
-                     & "Then Exit and restart application.", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                     & "Then Exit and restart application.", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                 MissingSetting = True
             End If
         End If
@@ -164,8 +164,8 @@ Partial Public Class MainForm
         ' message.
         If DisplayGroundStationLocalTimes = True Then
             Dim ExeFolderPath As String = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar
-            If File.Exists(ExeFolderPath & "HFDL_Ground_Station_TimeZones.txt") Then
-                LoadGroundStationTimeZones(ExeFolderPath & "HFDL_Ground_Station_TimeZones.txt")
+            If File.Exists(ExeFolderPath & HFDLGROUNDSTATIONSTIMEZONEFILENAMETEXT) Then
+                LoadGroundStationTimeZones(ExeFolderPath & HFDLGROUNDSTATIONSTIMEZONEFILENAMETEXT)
                 CalculateGroundStationsLocalTimes()
             End If
         End If
@@ -240,10 +240,10 @@ Partial Public Class MainForm
             ' Clearing the source table and then copying it gives the display table the same
             ' columns with no rows. If the format matches neither value, DisplayDataTable keeps
             ' whatever it held before.
-            If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+            If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
                 DisplayDataTableByGroundStation.Clear()
                 DisplayDataTable = DisplayDataTableByGroundStation.Copy
-            ElseIf My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYFREQUENCY" Then
+            ElseIf My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT Then
                 DisplayDataTableByFrequency.Clear()
                 DisplayDataTable = DisplayDataTableByFrequency.Copy
             End If
@@ -307,7 +307,7 @@ Partial Public Class MainForm
         My.Settings.Save()
 
         If Len(My.Settings.DisplayDataGridFormat) = 0 Then
-            My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION"
+            My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT
             My.Settings.Save()
         End If
 

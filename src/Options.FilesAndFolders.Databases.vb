@@ -15,7 +15,7 @@ Public Class OptionsFilesAndFoldersDatabasesForm
         If Len(My.Settings.HFDLActiveFrequenciesDatabaseFilename) > 0 Then
             HFDLActiveFrequenciesDatabaseFilenameLabel.Text = My.Settings.HFDLActiveFrequenciesDatabaseFilename
         Else
-            HFDLActiveFrequenciesDatabaseFilenameLabel.Text = "<<Not Assigned>>"
+            HFDLActiveFrequenciesDatabaseFilenameLabel.Text = NOTASSIGNED
         End If
 
         ' Set the form's size and location
@@ -47,7 +47,7 @@ Public Class OptionsFilesAndFoldersDatabasesForm
         If FilesAndFoldersDatabasesChangeMade Then
             MsgBox("Changes discarded",
                    vbInformation,
-                   "HFDL Active Frequencies v2.0.14")
+                   APPLICATIONNAMEANDVERSION)
         End If
 
         ' Runs on every close path (Save, Cancel or the title bar), so the main window is always
@@ -77,7 +77,7 @@ Public Class OptionsFilesAndFoldersDatabasesForm
         If FilesAndFoldersDatabasesChangeMade Then
 
             ' HFDL Active Frequencies Database Filename
-            If HFDLActiveFrequenciesDatabaseFilenameLabel.Text = "<<Not Assigned>>" Then
+            If HFDLActiveFrequenciesDatabaseFilenameLabel.Text = NOTASSIGNED Then
                 ' The placeholder maps back to an empty setting, matching the Len test in Load.
                 My.Settings.HFDLActiveFrequenciesDatabaseFilename = ""
             Else
@@ -148,8 +148,8 @@ Public Class OptionsFilesAndFoldersDatabasesForm
 
         MsgBox("HFDL Active Frequencies Database sqb file not selected",
                vbExclamation,
-               "HFDL Active Frequencies v2.0.14")
-        HFDLActiveFrequenciesDatabaseFilenameLabel.Text = "<<Not Assigned>>"
+               APPLICATIONNAMEANDVERSION)
+        HFDLActiveFrequenciesDatabaseFilenameLabel.Text = NOTASSIGNED
 
     End Sub
 

@@ -16,7 +16,7 @@ Public Class OptionsColoursFontsForm
 
             Dim ColoursFormSettings As FormSettingsModule.FormSettingsStructure
 
-            MainModule.ErrorDisplay.SetApplicationNameAndVersion("HFDL Active Frequencies v2.0.14")
+            MainModule.ErrorDisplay.SetApplicationNameAndVersion(APPLICATIONNAMEANDVERSION)
 
             'load colours from settings
 
@@ -89,7 +89,7 @@ Public Class OptionsColoursFontsForm
     ''' </summary>
     Private Sub ColoursForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
-        If ColoursFontsChangesMade Then MsgBox("Changes discarded", MsgBoxStyle.Information, "HFDL Active Frequencies v2.0.14")
+        If ColoursFontsChangesMade Then MsgBox("Changes discarded", MsgBoxStyle.Information, APPLICATIONNAMEANDVERSION)
 
         'reenable main form for input
 
@@ -185,7 +185,7 @@ Public Class OptionsColoursFontsForm
 
             If (TextColourTextBox.ForeColor = BackgroundColourTextBox.BackColor) Or (TextColourTextBox.ForeColor = SelectedColourTextBox.BackColor) Then
                 MsgBox("The text colour and the background colour are the same." + vbCrLf + _
-                       "You won't see anything!", MsgBoxStyle.Exclamation, "HFDL Active Frequencies v2.0.14")
+                       "You won't see anything!", MsgBoxStyle.Exclamation, APPLICATIONNAMEANDVERSION)
                 Exit Sub
             End If
 

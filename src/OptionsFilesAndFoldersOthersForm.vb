@@ -35,7 +35,7 @@ Public Class OptionsFilesAndFoldersOthersForm
         If Len(My.Settings.HFDLSystemTableFilename) > 0 Then
             HFDLSystemTableFilenameLabel.Text = My.Settings.HFDLSystemTableFilename
         Else
-            HFDLSystemTableFilenameLabel.Text = "<<Not Assigned>>"
+            HFDLSystemTableFilenameLabel.Text = NOTASSIGNED
         End If
         ' Save the initial value
         ExistingSystemTableFilename = HFDLSystemTableFilenameLabel.Text
@@ -79,7 +79,7 @@ Public Class OptionsFilesAndFoldersOthersForm
         If FilesAndFoldersOthersChangeMade Then
             ' Save clears the flag before closing, so this shows only when the browse button was
             ' used and the form then closed without saving, even if the dialog was cancelled.
-            MsgBox("Changes discarded", vbOKOnly + vbInformation, "HFDL Active Frequencies v2.0.14")
+            MsgBox("Changes discarded", vbOKOnly + vbInformation, APPLICATIONNAMEANDVERSION)
         End If
         ' Enable the Main Form and activate it
         MainForm.Enabled = True
@@ -101,7 +101,7 @@ Public Class OptionsFilesAndFoldersOthersForm
         Else
             ' The placeholder text means no table, so it is stored as an empty setting. Picking an
             ' invalid file after a valid one therefore clears the setting on Save.
-            If HFDLSystemTableFilenameLabel.Text = "<<Not Assigned>>" Then
+            If HFDLSystemTableFilenameLabel.Text = NOTASSIGNED Then
                 My.Settings.HFDLSystemTableFilename = ""
             Else
                 My.Settings.HFDLSystemTableFilename = HFDLSystemTableFilenameLabel.Text
@@ -160,8 +160,8 @@ Public Class OptionsFilesAndFoldersOthersForm
             If ValidSystemTableSelected(HFDLSystemTableFilenameLabel.Text) Then
                 ' valid system table selected
             Else
-                MsgBox(HFDLSystemTableFilenameLabel.Text & " is not a valid system table", +vbOKOnly + vbExclamation, "HFDL Active Frequencies v2.0.14")
-                HFDLSystemTableFilenameLabel.Text = "<<Not Assigned>>"
+                MsgBox(HFDLSystemTableFilenameLabel.Text & " is not a valid system table", +vbOKOnly + vbExclamation, APPLICATIONNAMEANDVERSION)
+                HFDLSystemTableFilenameLabel.Text = NOTASSIGNED
             End If
         Else
             ' Advise that nothing has been selected in the Dialog box
@@ -169,11 +169,11 @@ Public Class OptionsFilesAndFoldersOthersForm
 
             If Len(My.Settings.HFDLSystemTableFilename) > 0 Then
                 'HFDL System Table Filename has been successfully chosen/changed
-                MsgBox("New HFDL System Table not selected", +vbOKOnly + vbExclamation, "HFDL Active Frequencies v2.0.14")
+                MsgBox("New HFDL System Table not selected", +vbOKOnly + vbExclamation, APPLICATIONNAMEANDVERSION)
             Else
-                MsgBox("HFDL System Table not selected", +vbOKOnly + vbExclamation, "HFDL Active Frequencies v2.0.14")
+                MsgBox("HFDL System Table not selected", +vbOKOnly + vbExclamation, APPLICATIONNAMEANDVERSION)
                 ' With an existing setting, a cancelled dialog leaves the label as it was.
-                HFDLSystemTableFilenameLabel.Text = "<<Not Assigned>>"
+                HFDLSystemTableFilenameLabel.Text = NOTASSIGNED
             End If
         End If
         dlg1.Dispose()
@@ -193,12 +193,12 @@ Public Class OptionsFilesAndFoldersOthersForm
             While SystemTableFileReader.EndOfStream = False
 
                 Dim SystemTableLine As String = SystemTableFileReader.ReadLine
-                If InStr(SystemTableLine, "Latitude ") > 0 Then
+                If InStr(SystemTableLine, SYSTEMTABLEPCHFDLLATITUDETEXT) > 0 Then
                     'is a HFDL_Active_Frequencies or PC-HFDL system table
                     SystemTableFileReader.Close()
                     Return True
                 End If
-                If InStr(SystemTableLine, "lat = ") > 0 Then
+                If InStr(SystemTableLine, SYSTEMTABLEDUMPHFDLLATITUDETEXT) > 0 Then
                     ' is a system.conf located in the root directory of the dumphfdl folder
                     SystemTableFileReader.Close()
                     Return True

@@ -27,7 +27,7 @@ Public Class OptionsLogFilesForm
         If Len(My.Settings.WriteToLogOutputFolderName) > 0 Then
             LogFileFolderLabel.Text = My.Settings.WriteToLogOutputFolderName
         Else
-            LogFileFolderLabel.Text = "<<Not Assigned>>"
+            LogFileFolderLabel.Text = NOTASSIGNED
         End If
 
         Dim LogFilesFormSettings As FormSettingsStructure
@@ -60,7 +60,7 @@ Public Class OptionsLogFilesForm
     Private Sub OptionsLogFiles_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         If OptionsLogFilesChangeMade Then
-            MsgBox("Changes discarded", vbInformation, "HFDL Active Frequencies v2.0.14")
+            MsgBox("Changes discarded", vbInformation, APPLICATIONNAMEANDVERSION)
         End If
 
         ' Runs on every close path: Save, Cancel or the window's close box.
@@ -77,7 +77,7 @@ Public Class OptionsLogFilesForm
 
         ' The placeholder text must match the one set in Load and LogFileFolderButton_Click, or it
         ' would be saved as the folder name.
-        If LogFileFolderLabel.Text = "<<Not Assigned>>" Then
+        If LogFileFolderLabel.Text = NOTASSIGNED Then
             My.Settings.WriteToLogOutputFolderName = ""
 
         Else
@@ -124,10 +124,10 @@ Public Class OptionsLogFilesForm
         Else
             If Len(My.Settings.WriteToLogOutputFolderName) > 0 Then
                 LogFileFolderLabel.Text = My.Settings.WriteToLogOutputFolderName
-                MsgBox("New log file folder not selected", vbExclamation, "HFDL Active Frequencies v2.0.14")
+                MsgBox("New log file folder not selected", vbExclamation, APPLICATIONNAMEANDVERSION)
             Else
-                MsgBox("Log file folder not selected", vbExclamation, "HFDL Active Frequencies v2.0.14")
-                LogFileFolderLabel.Text = "<<Not Assigned>>"
+                MsgBox("Log file folder not selected", vbExclamation, APPLICATIONNAMEANDVERSION)
+                LogFileFolderLabel.Text = NOTASSIGNED
             End If
         End If
         FolderBrowser.Dispose()

@@ -78,18 +78,18 @@ Public Class OptionsMiscellaneousSettingsForm
             InputPortNumberTextBox.Text = CStr(My.Settings.InputPortNumber)
             ExistingPortNumber = My.Settings.InputPortNumber
         Else
-            InputPortNumberTextBox.Text = "<<Not Assigned>>"
+            InputPortNumberTextBox.Text = NOTASSIGNED
             ExistingPortNumber = 0
         End If
 
         ' Any other stored value leaves both layout buttons unchecked and ExistingDisplayFormat
         ' empty, so the next save always flags a new display format.
-        If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+        If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
             DisplayByGroundStationRadioButton.Checked = True
-            ExistingDisplayFormat = "DISPLAYDATAGRIDBYGROUNDSTATION"
-        ElseIf My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYFREQUENCY" Then
+            ExistingDisplayFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT
+        ElseIf My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT Then
             DisplayByFrequencyRadioButton.Checked = True
-            ExistingDisplayFormat = "DISPLAYDATAGRIDBYFREQUENCY"
+            ExistingDisplayFormat = DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT
         End If
 
         ' With no date format flag set, the date-and-time format is made the default and saved at
@@ -167,12 +167,12 @@ Public Class OptionsMiscellaneousSettingsForm
             If Math.Round(CDbl(InputPortNumberTextBox.Text)) > 0 AndAlso Math.Round(CDbl(InputPortNumberTextBox.Text)) <= 65535 Then
                 My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)
             Else
-                MsgBox("Input Port Number must be from 1 to 65535", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
+                MsgBox("Input Port Number must be from 1 to 65535", vbOKOnly Or vbExclamation, APPLICATIONNAMEANDVERSION)
                 Exit Sub
             End If
             My.Settings.InputPortNumber = CInt(InputPortNumberTextBox.Text)
         Else
-            MsgBox("Input Port Number must be numeric", vbOKOnly Or vbExclamation, "HFDL Active Frequencies v2.0.14")
+            MsgBox("Input Port Number must be numeric", vbOKOnly Or vbExclamation, APPLICATIONNAMEANDVERSION)
             Exit Sub
         End If
 
@@ -196,12 +196,12 @@ Public Class OptionsMiscellaneousSettingsForm
         End If
 
         If DisplayByGroundStationRadioButton.Checked = True Then
-            My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION"
+            My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT
             If My.Settings.DisplayDataGridFormat <> ExistingDisplayFormat Then
                 NewDisplayFormatRequired = True
             End If
         Else
-            My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYFREQUENCY"
+            My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYFREQUENCYTEXT
             If My.Settings.DisplayDataGridFormat <> ExistingDisplayFormat Then
                 NewDisplayFormatRequired = True
             End If
@@ -249,7 +249,7 @@ Public Class OptionsMiscellaneousSettingsForm
         ' Reached on Cancel or the window's close box; only the date format default in Load has
         ' been written by then.
         If OptionsMiscellaneousSettingsChangeMade = True Then
-            MsgBox("Changes discarded", vbOKOnly Or vbInformation, "HFDL Active Frequencies v2.0.14")
+            MsgBox("Changes discarded", vbOKOnly Or vbInformation, APPLICATIONNAMEANDVERSION)
         End If
 
         ' Runs on every close path, whether Save or Cancel.

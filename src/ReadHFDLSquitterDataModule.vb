@@ -43,7 +43,7 @@ Module ReadHFDLSquitterDataModule
     Private Const DECIMALZERO As String = ".0"
     Private Const DECIMALZEROKHZ As String = ".0 kHz"
 
-    Private ReadOnly ValidSourceName() As String = {"dumphfdl", "PC-HFDL", "MultiPSK"}
+    Private ReadOnly ValidSourceName() As String = {DUMPHFDLTEXT, PCHFDLTEXT, MULTIPSKTEXT}
 
     Private ErrorDisplay As New ErrorDisplayClass
     ''' <summary>
@@ -93,7 +93,7 @@ Module ReadHFDLSquitterDataModule
 
         Try
 
-            ErrorDisplay.SetApplicationNameAndVersion("HFDL Active Frequencies v2.0.14")
+            ErrorDisplay.SetApplicationNameAndVersion(APPLICATIONNAMEANDVERSION)
 
             ' The port in CurrentEndPoint does not filter senders. Receive overwrites the
             ' endpoint with the sender of each datagram.
@@ -125,7 +125,7 @@ Module ReadHFDLSquitterDataModule
                         SyncLock MainModule.SyncLocks.DatatableDataLock
                             ProcessPCHFDLMessage(InString)
                         End SyncLock
-                    ElseIf InStr(UCase(InString), AVALMUFHEADERTEXT) > 0 And InStr(InString, MULTIPSKUTCTEXT) > 0 And InStr(InString, "Squitter Protocol Data Unit") > 0 Then 'MultiPSK
+                    ElseIf InStr(UCase(InString), AVALMUFHEADERTEXT) > 0 And InStr(InString, MULTIPSKUTCTEXT) > 0 And InStr(InString, MULTIPSKSQUITTERMESSAGETEXT) > 0 Then 'MultiPSK
                         SyncLock MainModule.SyncLocks.DatatableDataLock
                             ProcessMultiPSKMessage(InString)
                         End SyncLock
@@ -241,7 +241,7 @@ Module ReadHFDLSquitterDataModule
                             ' and processing continues with the loaded SystemTable.
                             Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                MainModule.WriteToBadDataOutputFile("dumphfdl" & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                MainModule.WriteToBadDataOutputFile(DUMPHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
                             End SyncLock
                             SystemTableMessage = ""
                             Exit For
@@ -249,7 +249,7 @@ Module ReadHFDLSquitterDataModule
                     Else
                         Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                            MainModule.WriteToBadDataOutputFile("dumphfdl" & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                            MainModule.WriteToBadDataOutputFile(DUMPHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
                         End SyncLock
                         SystemTableMessage = ""
                         Exit For
@@ -272,7 +272,7 @@ Module ReadHFDLSquitterDataModule
                                 If FoundTime Then
                                     If DebugDumpHFDL Then
                                         SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock
-                                            MainModule.WriteToDebugOutputFile("dumphfdl - Incoming date = " & Format(SquitterMessageTime, "yyyyMMdd HH:mm:ss"), False)
+                                            MainModule.WriteToDebugOutputFile("dumphfdl - Incoming date = " & Format(SquitterMessageTime, APPDATEANDTIMEFORMATWITHSPACE), False)
                                         End SyncLock
                                     End If
                                 Else
@@ -432,7 +432,7 @@ Module ReadHFDLSquitterDataModule
         For r = 0 To UBound(AddRecord.GroundStationData)
             ' One log line per frequency: the originating station, the squitter time as
             ' yyyyMMdd HH:mm:ss, the station and the frequency, joined by COMMA.
-            ReceivedString = AddRecord.OriginatingGroundStationName & COMMA & Format(AddRecord.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+            ReceivedString = AddRecord.OriginatingGroundStationName & COMMA & Format(AddRecord.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
             For s = 0 To UBound(AddRecord.GroundStationData(r).Frequency)
 
                 If String.IsNullOrEmpty(AddRecord.GroundStationData(r).Frequency(s)) Then
@@ -457,7 +457,7 @@ Module ReadHFDLSquitterDataModule
         End SyncLock
         ' The time left in SquitterDataPopulateDatatableElapsedTime by this call is subtracted
         ' below, to give the parsing time on its own.
-        PopulateSquitterData("dumphfdl", AddRecord, SquitterDataPopulateDatatableElapsedTime)
+        PopulateSquitterData(DUMPHFDLTEXT, AddRecord, SquitterDataPopulateDatatableElapsedTime)
 
         'track how many messages are received
         dumphfdlCounter += 1
@@ -469,12 +469,12 @@ Module ReadHFDLSquitterDataModule
                 ReceivedString = "ProcessDumphfdlMessage elapsed process time"
                 ' "#####0.00" padded to 10 columns aligns the figures. For example, 12.5 ms is
                 ' written as "     12.50".
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
 
                 ' Total time minus the datatable time is the time spent parsing and logging.
                 ProcessMessageElapsedTime = ProcessMessageElapsedTime - SquitterDataPopulateDatatableElapsedTime
                 ReceivedString = "ProcessDumphfdlMessage process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End SyncLock
         End If
     End Sub
@@ -624,7 +624,7 @@ Module ReadHFDLSquitterDataModule
                         ' version and the message with its line breaks, separated by RS.
                         If FeedSystemTableVersion > SystemTableVersionNumber Then
                             If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & "dumphfdl" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
+                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & DUMPHFDLTEXT & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                                 ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                             End If
                         End If
@@ -638,7 +638,7 @@ Module ReadHFDLSquitterDataModule
                             ' station reaching this point, so one message can raise it several
                             ' times.
                             If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & "dumphfdl" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
+                                DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & DUMPHFDLTEXT & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                                 ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                             End If
                         End If
@@ -748,7 +748,7 @@ Module ReadHFDLSquitterDataModule
 
                         ' An unreadable time drops the message. It is logged whatever the
                         ' LogBadDataPCHFDL setting is.
-                        If Not DateTime.TryParseExact(SquitterTimeText, "HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, SquitterMessageTime) Then
+                        If Not DateTime.TryParseExact(SquitterTimeText, APPTIMEFORMAT, CultureInfo.InvariantCulture, DateTimeStyles.None, SquitterMessageTime) Then
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                 MainModule.WriteToBadDataOutputFile("PC-HFDL Extract Squitter Time - No time found in" & vbCrLf & SplitArray(i), False)
                             End SyncLock
@@ -756,7 +756,7 @@ Module ReadHFDLSquitterDataModule
                         End If
 
                         'PC-HFDL squitter time is UTC, so add with today's date
-                        SquitterMessageTime = Date.ParseExact(Format(Now.ToUniversalTime, "yyyyMMdd") & " " & SquitterTimeText, "yyyyMMdd HH:mm:ss", CultureInfo.InvariantCulture)
+                        SquitterMessageTime = Date.ParseExact(Format(Now.ToUniversalTime, APPDATEFORMAT) & " " & SquitterTimeText, APPDATEANDTIMEFORMATWITHSPACE, CultureInfo.InvariantCulture)
 
                         ' DateDiff counts hour boundaries crossed from now in UTC to the squitter
                         ' time. A squitter 23 or more hours ahead was sent before midnight, so it
@@ -782,14 +782,14 @@ Module ReadHFDLSquitterDataModule
                                 Next
                                 Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                    MainModule.WriteToBadDataOutputFile("PC-HFDL" & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                    MainModule.WriteToBadDataOutputFile(PCHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
                                 End SyncLock
                                 SystemTableMessage = ""
                             End If
                         Else
                             Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                MainModule.WriteToBadDataOutputFile("PC-HFDL" & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                MainModule.WriteToBadDataOutputFile(PCHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
                             End SyncLock
                             SystemTableMessage = ""
                         End If
@@ -879,7 +879,7 @@ Module ReadHFDLSquitterDataModule
 
         'add all this data to the HFDLMessages logfile
         For p = 0 To UBound(AddRecord.GroundStationData)
-            ReceivedString = AddRecord.OriginatingGroundStationName & COMMA & Format(AddRecord.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+            ReceivedString = AddRecord.OriginatingGroundStationName & COMMA & Format(AddRecord.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
             For q = 0 To UBound(AddRecord.GroundStationData(p).Frequency)
 
                 If String.IsNullOrEmpty(AddRecord.GroundStationData(p).Frequency(q)) Then
@@ -900,7 +900,7 @@ Module ReadHFDLSquitterDataModule
             MainModule.WriteToHFDLReceivedFrequenciesLogFile(SystemTableMessage)
         End SyncLock
 
-        PopulateSquitterData("PC-HFDL", AddRecord, SquitterDataPopulateDatatableElapsedTime)
+        PopulateSquitterData(PCHFDLTEXT, AddRecord, SquitterDataPopulateDatatableElapsedTime)
 
         'track how many messages are received
         PCHFDLCounter += 1
@@ -910,10 +910,10 @@ Module ReadHFDLSquitterDataModule
         If DebugOtherEventsProcessTime Then
             SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock
                 ReceivedString = "ProcessPC-HFDLMessage elapsed process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                 ProcessMessageElapsedTime = ProcessMessageElapsedTime - SquitterDataPopulateDatatableElapsedTime
                 ReceivedString = "ProcessPC-HFDLMessage process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End SyncLock
         End If
     End Sub
@@ -954,7 +954,7 @@ Module ReadHFDLSquitterDataModule
                     Exit Sub
                 End If
 
-                outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, "PC-HFDL")     'save the name of the groundstation which is used to collect each update from the system table
+                outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, PCHFDLTEXT)     'save the name of the groundstation which is used to collect each update from the system table
                 If Len(SquitterGroundStationName) = 0 Then SquitterGroundStationName = outGroundStationName
                 If Len(outGroundStationName) = 0 Then
                     'errors already logged
@@ -1127,7 +1127,7 @@ Module ReadHFDLSquitterDataModule
         Next
         If Not MUFHeaderFound Then
             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                MainModule.WriteToBadDataOutputFile("MultiPSK" & " No AVALMUFHEADER in" & vbCrLf & inMessageWithCRLF, False)
+                MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " No AVALMUFHEADER in" & vbCrLf & inMessageWithCRLF, False)
             End SyncLock
             Exit Sub
         End If
@@ -1143,7 +1143,7 @@ Module ReadHFDLSquitterDataModule
             If DateStartPosition = 0 Then
                 Dim noVersionMsg As String = " No System Table version in"
                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                    MainModule.WriteToBadDataOutputFile("MultiPSK" & noVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
+                    MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & noVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
                 End SyncLock
                 Exit Sub
             Else
@@ -1161,14 +1161,14 @@ Module ReadHFDLSquitterDataModule
                         Next
                         Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                            MainModule.WriteToBadDataOutputFile("MultiPSK" & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
+                            MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
                         End SyncLock
                         ReceivedMessage = ""
                     End If
                 Else
                     Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                        MainModule.WriteToBadDataOutputFile("MultiPSK" & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
+                        MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
                     End SyncLock
                     ReceivedMessage = ""
                 End If
@@ -1189,17 +1189,17 @@ Module ReadHFDLSquitterDataModule
                 Try
                     ' The time is the last 19 characters of the line. With DateFormat
                     ' "MM/dd/yyyy", "03/24/2023 18:01:00" is exactly 19 characters.
-                    FoundTime = DateTime.TryParseExact(Right(SplitArray(i), 19), AVAL.DateFormat & " HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, SquitterMessageTime) 'get the squitter date and time from the first line
+                    FoundTime = DateTime.TryParseExact(Right(SplitArray(i), 19), AVAL.DateFormat & TIMEFORMATWITHSPACE, CultureInfo.InvariantCulture, DateTimeStyles.None, SquitterMessageTime) 'get the squitter date and time from the first line
                     If FoundTime Then
                         Exit For
                     Else
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                            MainModule.WriteToBadDataOutputFile("MultiPSK" & " Extract Squitter Time - No time found in" & vbCrLf & SplitArray(i), False)
+                            MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " Extract Squitter Time - No time found in" & vbCrLf & SplitArray(i), False)
                         End SyncLock
                     End If
                 Catch ex As Exception
                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                        MainModule.WriteToBadDataOutputFile("MultiPSK" & " Extract Squitter Time - No time found in" & vbCrLf & SplitArray(i) & vbCrLf & ex.Message, False)
+                        MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " Extract Squitter Time - No time found in" & vbCrLf & SplitArray(i) & vbCrLf & ex.Message, False)
                     End SyncLock
                 End Try
                 Exit Sub
@@ -1243,7 +1243,7 @@ Module ReadHFDLSquitterDataModule
 
         'add all this data to the HFDLMessages logfile
         For r = 0 To UBound(AddRecord.GroundStationData)
-            ReceivedString = AddRecord.OriginatingGroundStationName & COMMA & Format(AddRecord.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+            ReceivedString = AddRecord.OriginatingGroundStationName & COMMA & Format(AddRecord.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
             For s = 0 To UBound(AddRecord.GroundStationData(r).Frequency)
 
                 If String.IsNullOrEmpty(AddRecord.GroundStationData(r).Frequency(s)) Then
@@ -1265,7 +1265,7 @@ Module ReadHFDLSquitterDataModule
 
         ' Only stations that passed validation reach this call; rejected later stations were
         ' never added to AddRecord.
-        PopulateSquitterData("MultiPSK", AddRecord, SquitterDataPopulateDatatableElapsedTime)  'hopefully, all groundstation data from this message is transfered to the database
+        PopulateSquitterData(MULTIPSKTEXT, AddRecord, SquitterDataPopulateDatatableElapsedTime)  'hopefully, all groundstation data from this message is transfered to the database
 
         'count the number of received messages
         MultiPSKCounter += 1
@@ -1275,10 +1275,10 @@ Module ReadHFDLSquitterDataModule
         If DebugOtherEventsProcessTime Then
             SyncLock MainModule.SyncLocks.WriteToDebugDataFileDatalock
                 ReceivedString = "ProcessMultiPSKMessage elapsed process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                 ProcessMessageElapsedTime = ProcessMessageElapsedTime - SquitterDataPopulateDatatableElapsedTime
                 ReceivedString = "ProcessMultiPSKMessage process time"
-                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                MainModule.WriteToDebugOutputFile(ReceivedString.PadRight(DEBUGPADDINGLENGTH) & ProcessMessageElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(DatetimeCurrent.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End SyncLock
         End If
 
@@ -1344,7 +1344,7 @@ Module ReadHFDLSquitterDataModule
                 Exit Sub
             End If
 
-            outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, "MultiPSK")     'save the ground station name
+            outGroundStationName = ValidateAndConvertGroundStationName(GroundStationText, inArray, MULTIPSKTEXT)     'save the ground station name
             If Len(SquitterGroundStationName) = 0 Then SquitterGroundStationName = outGroundStationName
             If Len(outGroundStationName) = 0 Then
                 'errors already logged
@@ -1369,7 +1369,7 @@ Module ReadHFDLSquitterDataModule
                         If Len(GroundStationNameAndFrequencies(j)) < 4 Or Len(GroundStationNameAndFrequencies(j)) > 5 Then        'less than 4 or greater than 5 digits is not valid
                             If LogBadDataMultiPSK Then
                                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                    MainModule.WriteToBadDataOutputFile("MultiPSK" & " - Invalid frequency " & GroundStationNameAndFrequencies(j) & " in " & outGroundStationName & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                    MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " - Invalid frequency " & GroundStationNameAndFrequencies(j) & " in " & outGroundStationName & vbCrLf & vbCrLf & SystemTableMessage, False)
                                 End SyncLock
                             End If
                             outFrequencies = Nothing
@@ -1386,7 +1386,7 @@ Module ReadHFDLSquitterDataModule
                                         If InStr(SystemTable(k), GroundStationNameAndFrequencies(j)) = 0 Then     'if the frequency is NOT in the groundstation line in the system table, then....
                                             If LogBadDataMultiPSK Then
                                                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                                    MainModule.WriteToBadDataOutputFile("MultiPSK" & " Incorrect frequency " & GroundStationNameAndFrequencies(j) & " assigned to " & outGroundStationName & vbCrLf & vbCrLf & "System table = " & SystemTable(k) & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                                    MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " Incorrect frequency " & GroundStationNameAndFrequencies(j) & " assigned to " & outGroundStationName & vbCrLf & vbCrLf & "System table = " & SystemTable(k) & vbCrLf & vbCrLf & SystemTableMessage, False)
                                                 End SyncLock
                                             End If
                                             FoundInvalidFrequency = True
@@ -1496,7 +1496,7 @@ Module ReadHFDLSquitterDataModule
             Templine = Split(inStr, ChrW(US))
             tempAVAL.AVALText = UCase(Templine(0))
             tempAVAL.ApplicationNameAndVersion = Templine(1)
-            tempAVAL.DateAndTime = DateTime.ParseExact(Left(Templine(2), 14), "yyyyMMddHHmmss", CultureInfo.InvariantCulture)
+            tempAVAL.DateAndTime = DateTime.ParseExact(Left(Templine(2), 14), APPDATEANDTIMEFORMATNOCOLON, CultureInfo.InvariantCulture)
             tempAVAL.MACAddress = Templine(3)
             tempAVAL.NameId = Templine(4)
             tempAVAL.DisplayFeedNo = Templine(5)

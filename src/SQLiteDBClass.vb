@@ -11,7 +11,7 @@ Public Class SQLiteDBClass
     End Sub
     Public Sub New()
         ' The name and version are passed on to every message ErrorDisplay shows.
-        ErrorDisplay.SetApplicationNameAndVersion("HFDL Active Frequencies v2.0.14")
+        ErrorDisplay.SetApplicationNameAndVersion(APPLICATIONNAMEANDVERSION)
         Return
     End Sub
 
@@ -23,7 +23,7 @@ Public Class SQLiteDBClass
         inProcedure &= " - SQLiteError "
 
         Try
-            WriteToDebugOutputFile(inProcedure & " SQLiteError = " & sqlex.ErrorCode & " " & sqlex.Message & " @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+            WriteToDebugOutputFile(inProcedure & " SQLiteError = " & sqlex.ErrorCode & " " & sqlex.Message & " @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             If Not File.Exists(inDatabaseFilename) Then
                 WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' no longer exists", False)
             End If
@@ -38,15 +38,15 @@ Public Class SQLiteDBClass
                     WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' can not be opened.", False)
                     Exit Try
                 Case Is = 8 'Attempt to write to file that is read-only
-                    WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' is currently read-only @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' is currently read-only @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                     Exit Try
                 ' Another connection in this process holds a conflicting lock.
                 Case Is = 6
-                    WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' is currently locked @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' is currently locked @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                     Exit Try
                 ' Another process holds the file.
                 Case Is = 5
-                    WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' is currently busy @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(inProcedure & "Database '" & inDatabaseFilename & "' is currently busy @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                     Exit Try
                 Case Is = 7
 
@@ -55,7 +55,7 @@ Public Class SQLiteDBClass
                 Case Is = 10
 
             End Select
-            WriteToDebugOutputFile(inProcedure & " SQLiteError = " & sqlex.ErrorCode & " " & sqlex.Message & " @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+            WriteToDebugOutputFile(inProcedure & " SQLiteError = " & sqlex.ErrorCode & " " & sqlex.Message & " @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
         Catch ex As Exception
             Dim inValues As String = ""
             inValues = "sqlex.ErrorCode|" & sqlex.ErrorCode
@@ -85,7 +85,7 @@ Public Class SQLiteDBClass
             Con.Open()
             ' A counter above zero means earlier attempts failed, so the recovery is logged.
             If RetryCtr > 0 Then
-                WriteToDebugOutputFile(DatabaseFilename & " found and can be opened @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile(DatabaseFilename & " found and can be opened @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End If
             RetryCtr = SQLITERETRYCTR
 
@@ -110,7 +110,7 @@ Public Class SQLiteDBClass
             Reader = cmd.ExecuteReader
 
             If RetryCtr > 0 Then
-                WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End If
             RetryCtr = SQLITERETRYCTR
 
@@ -131,7 +131,7 @@ Public Class SQLiteDBClass
             cmd.ExecuteNonQuery()
 
             If RetryCtr > 0 Then
-                WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End If
             RetryCtr = SQLITERETRYCTR
 
@@ -151,7 +151,7 @@ Public Class SQLiteDBClass
         Try
             Trans.Commit()
             If RetryCtr > 0 Then
-                WriteToDebugOutputFile("Can now commit data to '" & DatabaseFilename & ". @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("Can now commit data to '" & DatabaseFilename & ". @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
             End If
             RetryCtr = SQLITERETRYCTR
 
@@ -184,7 +184,7 @@ Public Class SQLiteDBClass
             ' The recovery line is logged only when DebugSQLiteErrors is set.
             If RetryCtr > 0 AndAlso DebugSQLiteErrors Then
                 SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                    WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                 End SyncLock
             End If
             RetryCtr = SQLITERETRYCTR
@@ -222,7 +222,7 @@ Public Class SQLiteDBClass
 
             If RetryCtr > 0 AndAlso DebugSQLiteErrors Then
                 SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                    WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(DatabaseFilename & " found and can now extract data @ " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                 End SyncLock
             End If
             RetryCtr = SQLITERETRYCTR

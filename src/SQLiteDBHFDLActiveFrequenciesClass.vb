@@ -14,7 +14,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
 
     Public Sub New()
         ' This name and version appear in every error this class reports.
-        ErrorDisplay.SetApplicationNameAndVersion("HFDL Active Frequencies v2.0.14")
+        ErrorDisplay.SetApplicationNameAndVersion(APPLICATIONNAMEANDVERSION)
     End Sub
     ''' <summary>
     ''' This must be called before any other method. Until then DatabaseFilename is empty. The name
@@ -306,7 +306,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
                 ' written as "12.35", padded left to 10 characters after a 50-character label.
                 If DebugOtherEventsProcessTime = True Then
                     SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                        WriteToDebugOutputFile(("InsertActivatedData " & indata.Length & " rows process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                        WriteToDebugOutputFile(("InsertActivatedData " & indata.Length & " rows process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                     End SyncLock
                 End If
             Catch ex As Exception
@@ -396,7 +396,7 @@ Public Class SQLiteDBHFDLActiveFrequenciesClass
 
             If DebugOtherEventsProcessTime = True Then
                 SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                    WriteToDebugOutputFile(("UpdateDeActivatedDate process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " To " & Format(Now.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                    WriteToDebugOutputFile(("UpdateDeActivatedDate process time").PadRight(DEBUGPADDINGLENGTH) & ProcessTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms" & " from " & Format(ProcessBeginTime.ToUniversalTime, FULLDATETIMESTAMP) & " To " & Format(Now.ToUniversalTime, FULLDATETIMESTAMP) & " UTC", False)
                 End SyncLock
             End If
 

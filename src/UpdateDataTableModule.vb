@@ -52,7 +52,7 @@ Module UpdateDataTableModule
 
         ' Only the exact value "DISPLAYDATAGRIDBYGROUNDSTATION" selects the ground station table.
         ' Any other value, including an empty one, merges into the frequency table.
-        If My.Settings.DisplayDataGridFormat = "DISPLAYDATAGRIDBYGROUNDSTATION" Then
+        If My.Settings.DisplayDataGridFormat = DISPLAYDATAGRIDFORMATBYGROUNDSTATIONTEXT Then
             SubRoutineName = NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable)
             PopulateSquitterDataIntoGroundStationDataTable(inSquitterData)
         Else
@@ -73,7 +73,7 @@ Module UpdateDataTableModule
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
                 ' Fixed column widths keep timing lines aligned. For example, 12.345 ms prints as
                 ' "12.35" right-aligned in 10 characters after a 50-character name.
-                WriteToDebugOutputFile(SubRoutineName.PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString("#####0.00").PadLeft(10) & "ms from " & Format(StartTime.ToUniversalTime, "yyyyMMdd HH:mm:ss.fff") & " to " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile(SubRoutineName.PadRight(DEBUGPADDINGLENGTH) & ElapsedTime.TotalMilliseconds.ToString(DEBUGTIMEFORMAT).PadLeft(10) & "ms from " & Format(StartTime.ToUniversalTime, FULLDATETIMESTAMP) & " to " & Format(Now.ToUniversalTime(), FULLDATETIMESTAMP) & " UTC", False)
             End SyncLock
         End If
 
@@ -110,11 +110,11 @@ Module UpdateDataTableModule
         ' With none set, nothing is merged for this squitter. In these patterns ":" is replaced
         ' by the current culture's time separator; the escaped "/" stays a slash.
         If My.Settings.DataGridDisplayDateAndTime Then
-            DateFormat = "yyyyMMdd HH:mm:ss"
+            DateFormat = APPDATEANDTIMEFORMATWITHSPACE
         ElseIf My.Settings.DataGridDisplayDayAndTime Then
             DateFormat = "dd\/HH:mm"
         ElseIf My.Settings.DataGridDisplayTime Then
-            DateFormat = "HH:mm"
+            DateFormat = TIMEFORMATHOURSMINS
         Else
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 WriteToBadDataOutputFile("PopulateSquitterDataIntoGroundStationDataTable Error 1 - No date format", False)
@@ -224,7 +224,7 @@ Module UpdateDataTableModule
                                                         WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " DeActivated," &
                                                                                             inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
                                                                                             FrequencyList(DataCount) & "," &
-                                                                                            Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                            Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                         )
                                                     End SyncLock
                                                     ' CStr(CInt(...)) passes the stored frequency as
@@ -243,7 +243,7 @@ Module UpdateDataTableModule
                                                     WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " DeActivated," &
                                                                                         inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
                                                                                         FrequencyList(DataCount) & "," &
-                                                                                        Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                        Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                     )
                                                 End SyncLock
                                                 SQLiteHFDLActiveFrequenciesRoutines.UpdateDeActivatedDate(CStr(CInt(FrequencyList(DataCount))), inSquitterData.OriginatingDateTime, inSquitterData.OriginatingGroundStationName)
@@ -261,7 +261,7 @@ Module UpdateDataTableModule
                                     ' squitter. The dump and the message are written under one
                                     ' lock so they stay together in the bad-data file.
                                     DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable), "BADDATA")
-                                    WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 3 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                    WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 3 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                              ex.Message, False
                                     )
                                 End SyncLock
@@ -294,7 +294,7 @@ Module UpdateDataTableModule
                                                     WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
                                                                                         inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
                                                                                         inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & "," &
-                                                                                        Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                        Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                 )
                                                 End SyncLock
 
@@ -329,7 +329,7 @@ Module UpdateDataTableModule
                                                         ' CreateFinalFeedDates writes. If no pair matches,
                                                         ' FeedDateValue keeps whatever it held from an
                                                         ' earlier pass.
-                                                        FeedDateValue = DateTime.ParseExact(FrequencyList(DataCount + 1), "yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture)
+                                                        FeedDateValue = DateTime.ParseExact(FrequencyList(DataCount + 1), APPDATEANDTIMEFORMATNOCOLON, System.Globalization.CultureInfo.InvariantCulture)
                                                         Exit For
                                                     End If
                                                 Next
@@ -353,7 +353,7 @@ Module UpdateDataTableModule
                                                 WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
                                                                                     inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
                                                                                     inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & "," &
-                                                                                    Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                    Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                 )
                                             End SyncLock
 
@@ -374,7 +374,7 @@ Module UpdateDataTableModule
                                     Catch ex As Exception
                                         SyncLock SyncLocks.WriteToBadDataFileDatalock
                                             DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable), "BADDATA")
-                                            WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 4 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                            WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 4 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                             ex.Message, False
                                         )
                                         End SyncLock
@@ -425,7 +425,7 @@ Module UpdateDataTableModule
                                                             WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
                                                                                                 inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
                                                                                                 inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & "," &
-                                                                                                Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                                Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                             )
                                                         End SyncLock
                                                         ReDim Preserve ActiveFrequencyArray(0 To ActiveFrequencyArray.Length)
@@ -448,7 +448,7 @@ Module UpdateDataTableModule
                                                     FrequencyList = Split(FeedDateData, ",")
                                                     For DataCount = 0 To FrequencyList.Length - 1 Step 2
                                                         If FrequencyList(DataCount) = inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) Then
-                                                            FeedDateValue = DateTime.ParseExact(FrequencyList(DataCount + 1), "yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture)
+                                                            FeedDateValue = DateTime.ParseExact(FrequencyList(DataCount + 1), APPDATEANDTIMEFORMATNOCOLON, System.Globalization.CultureInfo.InvariantCulture)
                                                             Exit For
                                                         End If
                                                     Next
@@ -461,7 +461,7 @@ Module UpdateDataTableModule
                                                         WriteToHFDLActiveFrequenciesLogFile(inSquitterData.OriginatingGroundStationName & " Activated," &
                                                                                             inSquitterData.GroundStationData(SquitterGroundStationDataCount).GroundStationName & "," &
                                                                                             inSquitterData.GroundStationData(SquitterGroundStationDataCount).Frequency(FrequencyListCount) & "," &
-                                                                                            Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                            Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                         )
                                                     End SyncLock
                                                     ReDim Preserve ActiveFrequencyArray(0 To ActiveFrequencyArray.Length)
@@ -477,7 +477,7 @@ SkipFrequency:
                                             Catch ex As Exception
                                                 SyncLock SyncLocks.WriteToBadDataFileDatalock
                                                     DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable), "BADDATA")
-                                                    WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 5 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                                    WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 5 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                                              ex.Message, False
                                                     )
                                                 End SyncLock
@@ -501,7 +501,7 @@ SkipFrequency:
                                 Catch ex As Exception
                                     SyncLock SyncLocks.WriteToBadDataFileDatalock
                                         DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable), "BADDATA")
-                                        WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 6 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                        WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 6 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                                  ex.Message, False
                                     )
                                     End SyncLock
@@ -531,7 +531,7 @@ SkipFrequency:
                         ' ErrorLineno records the last checkpoint reached, and only this catch
                         ' reports it. It locates the failure within this station's merge. The
                         ' inner catches that print Error 3 to Error 6 do not include it.
-                        WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " " & ErrorLineno & " Error 7 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                        WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " " & ErrorLineno & " Error 7 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                  ex.Message, False
                         )
                     End SyncLock
@@ -560,9 +560,9 @@ SkipFrequency:
                         ' SORTStatus is the label's position in GroundStationStatusArray, so
                         ' sorting on it follows that array's order. If a label is missing from the
                         ' array, the row keeps its previous Status and SORTStatus.
-                        If GroundStationStatusArray(GroundStationStatusArrayIndex) = "Squitter" Then
+                        If GroundStationStatusArray(GroundStationStatusArrayIndex) = GROUNDSTATIONSTATUSSQUITTERTEXT Then
                             GroundStationRow("SORTStatus") = GroundStationStatusArrayIndex
-                            GroundStationRow("Status") = "Squitter"
+                            GroundStationRow("Status") = GROUNDSTATIONSTATUSSQUITTERTEXT
                             Exit For
                         End If
                     Next
@@ -572,9 +572,9 @@ SkipFrequency:
                     ' column.
                     If GroundStationRow("Timeout") Then
                         For GroundStationStatusArrayIndex = 0 To GroundStationStatusArray.Length - 1
-                            If GroundStationStatusArray(GroundStationStatusArrayIndex) = "Timeout" Then
+                            If GroundStationStatusArray(GroundStationStatusArrayIndex) = GROUNDSTATIONSTATUSTIMEOUTTEXT Then
                                 GroundStationRow("SORTStatus") = GroundStationStatusArrayIndex
-                                GroundStationRow("Status") = "Timeout"
+                                GroundStationRow("Status") = GROUNDSTATIONSTATUSTIMEOUTTEXT
                                 Exit For
                             End If
                         Next
@@ -598,7 +598,7 @@ SkipFrequency:
         Catch ex As Exception
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable), "BADDATA")
-                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 8 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoGroundStationDataTable) & " Error 8 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                          ex.Message, False
                 )
             End SyncLock
@@ -634,11 +634,11 @@ SkipFrequency:
         GroundStationFrequencyName = ""
 
         If My.Settings.DataGridDisplayDateAndTime Then
-            DateFormat = "yyyyMMdd HH:mm:ss"
+            DateFormat = APPDATEANDTIMEFORMATWITHSPACE
         ElseIf My.Settings.DataGridDisplayDayAndTime Then
             DateFormat = "dd\/HH:mm"
         ElseIf My.Settings.DataGridDisplayTime Then
-            DateFormat = "HH:mm"
+            DateFormat = TIMEFORMATHOURSMINS
         Else
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 WriteToBadDataOutputFile(NameOf(PopulateSquitterDataIntoFrequencyDataTable) & " Error 1 - No date format", False)
@@ -770,7 +770,7 @@ SkipFrequency:
                                             WriteToHFDLActiveFrequenciesLogFile(GroundStationFrequencyList(GroundStationFrequencyCount).OriginatingGroundStationName & " Activated," &
                                                                                 GroundStationFrequencyList(GroundStationFrequencyCount).GroundStationName & "," &
                                                                                 GroundStationFrequencyList(GroundStationFrequencyCount).Frequency & "," &
-                                                                                Format(GroundStationFrequencyList(GroundStationFrequencyCount).OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                Format(GroundStationFrequencyList(GroundStationFrequencyCount).OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                             )
                                         End SyncLock
 
@@ -785,7 +785,7 @@ SkipFrequency:
                                     Catch ex As Exception
                                         SyncLock SyncLocks.WriteToBadDataFileDatalock
                                             DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                                            WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 4 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                            WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 4 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                                      ex.Message, False
                             )
                                         End SyncLock
@@ -814,7 +814,7 @@ SkipFrequency:
                                     Catch ex As Exception
                                         SyncLock SyncLocks.WriteToBadDataFileDatalock
                                             DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                                            WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 4A - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                            WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 4A - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                                      ex.Message, False
                             )
                                         End SyncLock
@@ -880,7 +880,7 @@ SkipFrequency:
                                                 WriteToHFDLActiveFrequenciesLogFile(GroundStationFrequencyList(GroundStationFrequencyCount).OriginatingGroundStationName & " Activated," &
                                                                                     GroundStationFrequencyList(GroundStationFrequencyCount).GroundStationName & "," &
                                                                                     GroundStationFrequencyList(GroundStationFrequencyCount).Frequency & "," &
-                                                                                    Format(GroundStationFrequencyList(GroundStationFrequencyCount).OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                    Format(GroundStationFrequencyList(GroundStationFrequencyCount).OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                                 )
                                             End SyncLock
 
@@ -895,7 +895,7 @@ SkipFrequency:
                                         Catch ex As Exception
                                             SyncLock SyncLocks.WriteToBadDataFileDatalock
                                                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                                                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 5 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 5 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                                          ex.Message, False
                             )
                                             End SyncLock
@@ -924,7 +924,7 @@ SkipFrequency:
                                         Catch ex As Exception
                                             SyncLock SyncLocks.WriteToBadDataFileDatalock
                                                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                                                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 5A - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 5A - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                                          ex.Message, False
                             )
                                             End SyncLock
@@ -936,7 +936,7 @@ SkipFrequency:
                         Catch ex As Exception
                             SyncLock SyncLocks.WriteToBadDataFileDatalock
                                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 8 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 8 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                                          ex.Message, False
                             )
                             End SyncLock
@@ -948,7 +948,7 @@ SkipFrequency:
             Catch ex As Exception
                 SyncLock SyncLocks.WriteToBadDataFileDatalock
                     DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                    WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 9 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                    WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 9 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                              ex.Message, False
                 )
                 End SyncLock
@@ -958,7 +958,7 @@ SkipFrequency:
         Catch ex As Exception
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 10 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 10 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                          ex.Message, False
                 )
             End SyncLock
@@ -1008,7 +1008,7 @@ SkipFrequency:
         Catch ex As Exception
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 11 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 11 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                          ex.Message, False
                 )
             End SyncLock
@@ -1056,12 +1056,12 @@ SkipFrequency:
                                             SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                 WriteToHFDLActiveFrequenciesLogFile(.OriginatingGroundStationName & " DeActivated," & .GroundStationName & "," &
                                                                                     ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & "," &
-                                                                                    Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                    Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                             )
                                             End SyncLock
                                             SQLiteHFDLActiveFrequenciesRoutines.UpdateDeActivatedDate(ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1"), .OriginatingDateTime, .OriginatingGroundStationName)
                                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                                WriteToDebugOutputFile("DeActivatedFrequency : " & .GroundStationName & " " & GroundStationFrequencyListString & " at " & Format(.OriginatingDateTime, "yyyyMMdd HH:mm:ss"), False)
+                                                WriteToDebugOutputFile("DeActivatedFrequency : " & .GroundStationName & " " & GroundStationFrequencyListString & " at " & Format(.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE), False)
                                             End SyncLock
                                         End If
                                     ElseIf Not ActiveFrequencyRows(ActiveFrequencyRowCount)("HomeSquitter") Then
@@ -1070,12 +1070,12 @@ SkipFrequency:
                                             SyncLock SyncLocks.WriteToHFDLLogFilesDatalock
                                                 WriteToHFDLActiveFrequenciesLogFile(.OriginatingGroundStationName & " DeActivated," & .GroundStationName & "," &
                                                                                     ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1") & "," &
-                                                                                    Format(inSquitterData.OriginatingDateTime, "yyyyMMdd HH:mm:ss")
+                                                                                    Format(inSquitterData.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE)
                                             )
                                             End SyncLock
                                             SQLiteHFDLActiveFrequenciesRoutines.UpdateDeActivatedDate(ActiveFrequencyRows(ActiveFrequencyRowCount)("Frequency1"), .OriginatingDateTime, .OriginatingGroundStationName)
                                             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                                                WriteToDebugOutputFile("DeActivatedFrequency : " & .GroundStationName & " " & GroundStationFrequencyListString & " at " & Format(.OriginatingDateTime, "yyyyMMdd HH:mm:ss"), False)
+                                                WriteToDebugOutputFile("DeActivatedFrequency : " & .GroundStationName & " " & GroundStationFrequencyListString & " at " & Format(.OriginatingDateTime, APPDATEANDTIMEFORMATWITHSPACE), False)
                                             End SyncLock
                                         End If
                                     End If
@@ -1089,7 +1089,7 @@ SkipFrequency:
         Catch ex As Exception
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 12 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 12 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                          ex.Message, False
                 )
             End SyncLock
@@ -1122,7 +1122,7 @@ SkipFrequency:
         Catch ex As Exception
             SyncLock SyncLocks.WriteToBadDataFileDatalock
                 DumpHFDLActiveFrequencyData(inSquitterData, NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable), "BADDATA")
-                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 13 - " & Format(Now.ToUniversalTime(), "yyyyMMdd HH:mm:ss") & vbNewLine &
+                WriteToBadDataOutputFile(NameOf(HFDLActiveFrequencies.PopulateSquitterDataIntoFrequencyDataTable) & " Error 13 - " & Format(Now.ToUniversalTime(), APPDATEANDTIMEFORMATWITHSPACE) & vbNewLine &
                                          ex.Message, False
                 )
             End SyncLock
@@ -1139,18 +1139,18 @@ SkipFrequency:
                 ' This ground station squitter - if no frequency then squitter else timeout
                 '
                 For GroundStationStatusArrayIndex = 0 To GroundStationStatusArray.Length - 1
-                    If GroundStationStatusArray(GroundStationStatusArrayIndex) = "Squitter" Then
+                    If GroundStationStatusArray(GroundStationStatusArrayIndex) = GROUNDSTATIONSTATUSSQUITTERTEXT Then
                         FrequencyRow("SORTStatus") = GroundStationStatusArrayIndex
-                        FrequencyRow("Status") = "Squitter"
+                        FrequencyRow("Status") = GROUNDSTATIONSTATUSSQUITTERTEXT
                         Exit For
                     End If
                 Next
             Else
                 If FrequencyRow("Timeout") Then
                     For GroundStationStatusArrayIndex = 0 To GroundStationStatusArray.Length - 1
-                        If GroundStationStatusArray(GroundStationStatusArrayIndex) = "Timeout" Then
+                        If GroundStationStatusArray(GroundStationStatusArrayIndex) = GROUNDSTATIONSTATUSTIMEOUTTEXT Then
                             FrequencyRow("SORTStatus") = GroundStationStatusArrayIndex
-                            FrequencyRow("Status") = "Timeout"
+                            FrequencyRow("Status") = GROUNDSTATIONSTATUSTIMEOUTTEXT
                             Exit For
                         End If
                     Next
@@ -1209,7 +1209,7 @@ SkipFrequency:
         For CheckCount = 0 To inFrequencies.Length - 1
             ' Every frequency gets the same yyyyMMddHHmmss stamp. For a time of 14:05:09, the
             ' stamp ends in "140509".
-            FeedDates = FeedDates & inFrequencies(CheckCount) & "," & Format(inOriginatingDate, "yyyyMMddHHmmss") & ","
+            FeedDates = FeedDates & inFrequencies(CheckCount) & "," & Format(inOriginatingDate, APPDATEANDTIMEFORMATNOCOLON) & ","
         Next
         Return (Left(FeedDates, Len(FeedDates) - 1))
     End Function
@@ -1225,7 +1225,7 @@ SkipFrequency:
             End If
             ' SORTReceivedAt holds the restored first-received time, so the stored stamp survives
             ' later squitters. It is parsed back with ParseExact in the same format.
-            FeedDates = FeedDates + (ActiveFrequencyRow("Frequency" & CheckCount + 1) & "," & Format(ActiveFrequencyRow("SORTReceivedAt" & CheckCount + 1), "yyyyMMddHHmmss") & ",")
+            FeedDates = FeedDates + (ActiveFrequencyRow("Frequency" & CheckCount + 1) & "," & Format(ActiveFrequencyRow("SORTReceivedAt" & CheckCount + 1), APPDATEANDTIMEFORMATNOCOLON) & ",")
         Next
         Return (Left(FeedDates, Len(FeedDates) - 1))
     End Function

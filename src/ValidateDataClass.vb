@@ -4,7 +4,7 @@ Public Class ValidateDataClass
     Sub New()
         ' Each instance owns its own error display, labelled with the program name and version.
         ErrorDisplay = New ErrorDisplayClass
-        ErrorDisplay.SetApplicationNameAndVersion("HFDL Active Frequencies v2.0.14")
+        ErrorDisplay.SetApplicationNameAndVersion(APPLICATIONNAMEANDVERSION)
     End Sub
 
     Public Function ModeSIsValid(inModeS As String) As Boolean
