@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 
 ''' <summary>
-''' Issue 4: timeouts, sorting, selecting, Save Data Grid, Statistics, roll-over and Exit.
+''' Timeouts, sorting, selecting, Save Data Grid, Statistics, roll-over and Exit.
 ''' </summary>
 Public Class GridTests
 

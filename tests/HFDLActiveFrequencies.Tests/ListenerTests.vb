@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 3: the main window behind the expiry check, Start, and squitters from each decoder.
+''' The main window behind the expiry check, Start, and squitters from each decoder.
 ''' </summary>
 Public Class ListenerTests
 

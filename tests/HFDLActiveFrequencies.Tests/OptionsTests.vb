@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 5: the option dialogs, opened from the Options menu of the main window, the ini file and the
+''' The option dialogs, opened from the Options menu of the main window, the ini file and the
 ''' ground station local times.
 ''' </summary>
 Public Class OptionsTests
