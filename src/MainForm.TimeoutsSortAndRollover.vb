@@ -111,7 +111,7 @@ Partial Public Class MainForm
 
             ' Log any errors
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                WriteToDebugOutputFile("CheckGroundStationTimeOut Error - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime(), " yyyyMMdd" & " HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("CheckGroundStationTimeOut Error - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime(), FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
             End SyncLock
 
         End Try
@@ -197,7 +197,7 @@ Partial Public Class MainForm
 
             ' Log any errors
             SyncLock SyncLocks.WriteToDebugDataFileDatalock
-                WriteToDebugOutputFile("CheckFrequencyTimeOut Error - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime(), " yyyyMMdd" & " HH:mm:ss.fff") & " UTC", False)
+                WriteToDebugOutputFile("CheckFrequencyTimeOut Error - " & ex.Message & vbNewLine & Format(Now.ToUniversalTime(), FULLDATETIMESTAMPWITHLEADINGSPACE) & " UTC", False)
             End SyncLock
 
         End Try
