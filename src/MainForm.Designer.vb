@@ -16,7 +16,7 @@ Partial Public Class MainForm
         Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OptionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OptionsColoursAndFontsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.OptionsFilesAndFoldersOthers = New System.Windows.Forms.ToolStripMenuItem()
+        Me.OptionsFilesAndFoldersToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OptionsFilesAndFoldersDatabasesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OptionsFilesAndFoldersOthersToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OptionsLogFilesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -70,7 +70,7 @@ Partial Public Class MainForm
         '
         'OptionsToolStripMenuItem
         '
-        Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsColoursAndFontsToolStripMenuItem, Me.OptionsFilesAndFoldersOthers, Me.OptionsLogFilesToolStripMenuItem, Me.OptionsMiscellaneousSettingsToolStripMenuItem})
+        Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsColoursAndFontsToolStripMenuItem, Me.OptionsFilesAndFoldersToolStripMenuItem, Me.OptionsLogFilesToolStripMenuItem, Me.OptionsMiscellaneousSettingsToolStripMenuItem})
         Me.OptionsToolStripMenuItem.Name = "OptionsToolStripMenuItem"
         Me.OptionsToolStripMenuItem.Size = New System.Drawing.Size(73, 20)
         Me.OptionsToolStripMenuItem.Text = "Options ..."
@@ -81,12 +81,12 @@ Partial Public Class MainForm
         Me.OptionsColoursAndFontsToolStripMenuItem.Size = New System.Drawing.Size(206, 22)
         Me.OptionsColoursAndFontsToolStripMenuItem.Text = "Colours and Fonts"
         '
-        'OptionsFilesAndFoldersOthers
+        'OptionsFilesAndFoldersToolStripMenuItem
         '
-        Me.OptionsFilesAndFoldersOthers.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsFilesAndFoldersDatabasesToolStripMenuItem, Me.OptionsFilesAndFoldersOthersToolStripMenuItem})
-        Me.OptionsFilesAndFoldersOthers.Name = "OptionsFilesAndFoldersOthers"
-        Me.OptionsFilesAndFoldersOthers.Size = New System.Drawing.Size(206, 22)
-        Me.OptionsFilesAndFoldersOthers.Text = "Files and Folders ..."
+        Me.OptionsFilesAndFoldersToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsFilesAndFoldersDatabasesToolStripMenuItem, Me.OptionsFilesAndFoldersOthersToolStripMenuItem})
+        Me.OptionsFilesAndFoldersToolStripMenuItem.Name = "OptionsFilesAndFoldersToolStripMenuItem"
+        Me.OptionsFilesAndFoldersToolStripMenuItem.Size = New System.Drawing.Size(206, 22)
+        Me.OptionsFilesAndFoldersToolStripMenuItem.Text = "Files and Folders ..."
         '
         'OptionsFilesAndFoldersDatabasesToolStripMenuItem
         '
@@ -195,7 +195,7 @@ Partial Public Class MainForm
     Friend WithEvents ExitToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents OptionsToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents OptionsMiscellaneousSettingsToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents OptionsFilesAndFoldersOthers As ToolStripMenuItem
+    Friend WithEvents OptionsFilesAndFoldersToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents OptionsFilesAndFoldersDatabasesToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents OptionsFilesAndFoldersOthersToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents OptionsLogFilesToolStripMenuItem As ToolStripMenuItem
