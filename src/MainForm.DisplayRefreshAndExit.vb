@@ -323,7 +323,7 @@ Partial Public Class MainForm
             ' below.
             Dim MessageLines() = Split(CStr(e.UserState), Chr(RS))
 
-            My.Forms.AlertForm.AlertLabel.Text = "*** POSSIBLE NEW SYSTEM TABLE " & MessageLines(1) & " Also check 'BadData' file ***"
+            My.Forms.AlertForm.AlertLabel.Text = ALERTTEXT1 & MessageLines(1) & ALERTTEXT2
             My.Forms.AlertForm.AlertRichTextBox.Text = MessageLines(0) & vbNewLine & vbNewLine & MessageLines(2)
 
             ' An alert window that is already open is restored and brought to the front instead of

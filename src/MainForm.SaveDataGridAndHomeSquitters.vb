@@ -66,8 +66,8 @@ Partial Public Class MainForm
                 CurrentDateTime = Format(Now().ToUniversalTime, APPDATEANDTIMEFORMATNOCOLON)
 
 
-                CSVFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESLOGSAVEDDATAGRIDFILENAMETEXT & "_" & CurrentDateTime & ".csv"
-                DataGridFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESLOGSAVEDDATAGRIDFILENAMETEXT & "_" & CurrentDateTime & ".log"
+                CSVFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESLOGSAVEDDATAGRIDFILENAMETEXT & "_" & CurrentDateTime & LOGFILEEXCELEXTENSION
+                DataGridFileName = My.Settings.WriteToLogOutputFolderName & Path.DirectorySeparatorChar & HFDLACTIVEFREQUENCIESLOGSAVEDDATAGRIDFILENAMETEXT & "_" & CurrentDateTime & LOGFILETEXTEXTENSION
 
 
                 CSVWriter = My.Computer.FileSystem.OpenTextFileWriter(CSVFileName, True, System.Text.Encoding.Default)

@@ -117,7 +117,7 @@ Partial Public Class MainForm
 
         ' The database lives in the log output folder, which the check above has already confirmed
         ' exists.
-        HFDLActiveFrequenciesDatabaseFilename = My.Settings.WriteToLogOutputFolderName & "\HFDLActiveFrequencies.sqb"
+        HFDLActiveFrequenciesDatabaseFilename = My.Settings.WriteToLogOutputFolderName & "\" & HFDLACTIVEFREQUENCIESDATABASEFILENAMETEXT & HFDLACTIVEFREQUENCIESDATABASEFILENAMESUFFIX
         ' The filename must be set before the create and delete calls below, which act on it.
         SQLiteDBHFDLActiveFrequencies.SetHFDLActiveDatabaseFilename(HFDLActiveFrequenciesDatabaseFilename)
 
