@@ -237,7 +237,7 @@ Module ReadHFDLSquitterDataModule
                             For k = 0 To UBound(SplitArray)
                                 SystemTableMessage = SystemTableMessage & SplitArray(k) & vbCrLf
                             Next
-                            ' A mismatch is logged whatever the LogBadDataDumphfdl setting is,
+                            ' A mismatch is logged whatever the LogBadDataDumpHFDL setting is,
                             ' and processing continues with the loaded SystemTable.
                             Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
@@ -276,7 +276,7 @@ Module ReadHFDLSquitterDataModule
                                         End SyncLock
                                     End If
                                 Else
-                                    If LogBadDataDumphfdl Then
+                                    If LogBadDataDumpHFDL Then
                                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                             MainModule.WriteToBadDataOutputFile("dumphfdl Error 2 - Bad date and time in " & inMessage, False)
                                         End SyncLock
@@ -286,7 +286,7 @@ Module ReadHFDLSquitterDataModule
                                     Exit Sub
                                 End If
                             Catch ex As Exception
-                                If LogBadDataDumphfdl Then
+                                If LogBadDataDumpHFDL Then
                                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                         MainModule.WriteToBadDataOutputFile("dumphfdl Error 3 - Bad date and time in " & inMessage, False)
                                     End SyncLock
@@ -297,7 +297,7 @@ Module ReadHFDLSquitterDataModule
                         Exit For
                     End If
                 Catch ex As Exception
-                    If LogBadDataDumphfdl Then
+                    If LogBadDataDumpHFDL Then
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                             MainModule.WriteToBadDataOutputFile("dumphfdl Error 4 - " & SplitArray(p) & " " & ex.Message & CRLF & inMessage, False)
                         End SyncLock
@@ -306,7 +306,7 @@ Module ReadHFDLSquitterDataModule
                 End Try
             Next
         Catch ex As Exception
-            If LogBadDataDumphfdl Then
+            If LogBadDataDumpHFDL Then
                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                     MainModule.WriteToBadDataOutputFile("dumphfdl Error 5 -  " & ex.Message & CRLF & inMessage, False)
                 End SyncLock
@@ -399,7 +399,7 @@ Module ReadHFDLSquitterDataModule
                                 Exit For
                             End If
                         Catch ex As Exception
-                            If LogBadDataDumphfdl Then
+                            If LogBadDataDumpHFDL Then
                                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                     MainModule.WriteToBadDataOutputFile("dumphfdl Error 6 - " & SplitArray(r) & " " & ex.Message & CRLF & inMessage, False)
                                 End SyncLock
@@ -417,7 +417,7 @@ Module ReadHFDLSquitterDataModule
                 End SyncLock
             End If
         Catch ex As Exception
-            If LogBadDataDumphfdl Then
+            If LogBadDataDumpHFDL Then
                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                     MainModule.WriteToBadDataOutputFile("dumphfdl Error 7 - " & ex.Message & CRLF & inMessage, False)
                 End SyncLock
@@ -436,7 +436,7 @@ Module ReadHFDLSquitterDataModule
             For s = 0 To UBound(AddRecord.GroundStationData(r).Frequency)
 
                 If String.IsNullOrEmpty(AddRecord.GroundStationData(r).Frequency(s)) Then
-                    If LogBadDataDumphfdl Then
+                    If LogBadDataDumpHFDL Then
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                             MainModule.WriteToBadDataOutputFile("dumphfdl Missing frequency in" & vbCrLf & inMessage, False)
                         End SyncLock
@@ -529,7 +529,7 @@ Module ReadHFDLSquitterDataModule
                             Exit Sub
                         End If
                     Else
-                        If LogBadDataDumphfdl Then
+                        If LogBadDataDumpHFDL Then
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                 MainModule.WriteToBadDataOutputFile("ExtractDumpHFDLGroundStationNameAndFrequencies - No Ground Station in " & inArray(inIndex) & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                             End SyncLock
@@ -538,7 +538,7 @@ Module ReadHFDLSquitterDataModule
                         Exit Sub
                     End If
                 Catch ex As Exception
-                    If LogBadDataDumphfdl Then
+                    If LogBadDataDumpHFDL Then
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                             MainModule.WriteToBadDataOutputFile("ExtractDumpHFDLGroundStationNameAndFrequencies - Error 1 - " & ex.Message & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                         End SyncLock
@@ -563,7 +563,7 @@ Module ReadHFDLSquitterDataModule
                             ' and "179340" fail. One bad value rejects the whole list for this
                             ' station.
                             If Len(NewFreqs(y)) < 4 Or Len(NewFreqs(y)) > 5 Then        'less than 4 or greater than 5 digits is not valid
-                                If LogBadDataDumphfdl Then
+                                If LogBadDataDumpHFDL Then
                                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                         MainModule.WriteToBadDataOutputFile("DumpHFDL - Invalid frequency " & NewFreqs(y) & " in " & outGroundStationName & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                                     End SyncLock
@@ -574,7 +574,7 @@ Module ReadHFDLSquitterDataModule
                         Next
 
                     Catch ex As Exception
-                        If LogBadDataDumphfdl Then
+                        If LogBadDataDumpHFDL Then
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                 MainModule.WriteToBadDataOutputFile("ExtractDumpHFDLGroundStationNameAndFrequencies - Error 2 - " & ex.Message & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                             End SyncLock
@@ -592,7 +592,7 @@ Module ReadHFDLSquitterDataModule
                             If InStr(SystemTable(k), outGroundStationName) > 0 Then      'find the correct groundstation line
                                 For m = 0 To NewFreqs.Length - 1            'for each freq in NewFreqs
                                     If InStr(SystemTable(k), NewFreqs(m)) = 0 Then     'if the frequencies is not found
-                                        If LogBadDataDumphfdl Then
+                                        If LogBadDataDumpHFDL Then
                                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                                 MainModule.WriteToBadDataOutputFile("DumpHFDL - Incorrect frequency " & NewFreqs(m) & " assigned to " & outGroundStationName & vbCrLf & vbCrLf & "System table = " & SystemTable(k) & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                                             End SyncLock
@@ -606,7 +606,7 @@ Module ReadHFDLSquitterDataModule
                             End If
                         Next
                     Catch ex As Exception
-                        If LogBadDataDumphfdl Then
+                        If LogBadDataDumpHFDL Then
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                                 MainModule.WriteToBadDataOutputFile("ExtractDumpHFDLGroundStationNameAndFrequencies - Error 3 - " & ex.Message & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                             End SyncLock
@@ -655,7 +655,7 @@ Module ReadHFDLSquitterDataModule
                 Else
                     'If frequencies not defined for a specific groundstation then we assume that this ground station has no frequencies defined in the system table hence 
                     'spurious ground station errors when this ID is found in dumphfdl feed
-                    If LogBadDataDumphfdl Then
+                    If LogBadDataDumpHFDL Then
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                             MainModule.WriteToBadDataOutputFile("ExtractDumpHFDLGroundStationNameAndFrequencies - No Frequencies defined for " & outGroundStationName & " " & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                         End SyncLock
@@ -665,7 +665,7 @@ Module ReadHFDLSquitterDataModule
             End If
 
         Catch ex As Exception
-            If LogBadDataDumphfdl Then
+            If LogBadDataDumpHFDL Then
                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
                     MainModule.WriteToBadDataOutputFile("ExtractDumpHFDLGroundStationNameAndFrequencies - Error 4 - " & ex.Message & vbCrLf & vbCrLf & DeBugSystemTableMessage, False)
                 End SyncLock
@@ -1022,7 +1022,7 @@ Module ReadHFDLSquitterDataModule
                     outFrequencies = Nothing
                     If FeedSystemTableVersion > SystemTableVersionNumber Then
                         If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                            DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using PC-HFDL" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
+                            DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & PCHFDLTEXT & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                             ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                         End If
                     End If
@@ -1033,7 +1033,7 @@ Module ReadHFDLSquitterDataModule
                 'If the feed system table version is the next version then we will show it in the notification dialog box 
                 If FeedSystemTableVersion > SystemTableVersionNumber Then
                     If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                        DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using PC-HFDL" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
+                        DeBugSystemTableMessage = "Received from " & SquitterGroundStationName & " using " & PCHFDLTEXT & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                         ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, DeBugSystemTableMessage)
                     End If
                 End If
@@ -1437,7 +1437,7 @@ Module ReadHFDLSquitterDataModule
                 outFrequencies = Nothing
                 If FeedSystemTableVersion > SystemTableVersionNumber Then
                     If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                        SystemTableMessage = "Received from " & SquitterGroundStationName & " using MultiPSK" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
+                        SystemTableMessage = "Received from " & SquitterGroundStationName & " using " & MULTIPSKTEXT & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                         ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, SystemTableMessage)
                     End If
                 End If
@@ -1448,7 +1448,7 @@ Module ReadHFDLSquitterDataModule
             'If the feed system table version is the next version then we will show it in the notification dialog box 
             If FeedSystemTableVersion > SystemTableVersionNumber Then
                 If FeedSystemTableVersion = SystemTableVersionNumber + 1 Then
-                    SystemTableMessage = "Received from " & SquitterGroundStationName & " using MultiPSK" & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
+                    SystemTableMessage = "Received from " & SquitterGroundStationName & " using " & MULTIPSKTEXT & Chr(RS) & FeedSystemTableVersion & Chr(RS) & inMessageWithCRLF
                     ReadHFDLActiveFrequenciesDataBackgroundWorker.ReportProgress(99, SystemTableMessage)
                 End If
             End If
