@@ -239,17 +239,15 @@ Module ReadHFDLSquitterDataModule
                             Next
                             ' A mismatch is logged whatever the LogBadDataDumpHFDL setting is,
                             ' and processing continues with the loaded SystemTable.
-                            Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                MainModule.WriteToBadDataOutputFile(DUMPHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                MainModule.WriteToBadDataOutputFile(DUMPHFDLTEXT & " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber & vbCrLf & vbCrLf & SystemTableMessage, False)
                             End SyncLock
                             SystemTableMessage = ""
                             Exit For
                         End If
                     Else
-                        Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                            MainModule.WriteToBadDataOutputFile(DUMPHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                            MainModule.WriteToBadDataOutputFile(DUMPHFDLTEXT & " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric" & vbCrLf & vbCrLf & SystemTableMessage, False)
                         End SyncLock
                         SystemTableMessage = ""
                         Exit For
@@ -780,16 +778,14 @@ Module ReadHFDLSquitterDataModule
                                 For k = 0 To UBound(SplitArray)
                                     SystemTableMessage = SystemTableMessage & SplitArray(k) & vbCrLf
                                 Next
-                                Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                    MainModule.WriteToBadDataOutputFile(PCHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                    MainModule.WriteToBadDataOutputFile(PCHFDLTEXT & " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber & vbCrLf & vbCrLf & SystemTableMessage, False)
                                 End SyncLock
                                 SystemTableMessage = ""
                             End If
                         Else
-                            Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                             SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                                MainModule.WriteToBadDataOutputFile(PCHFDLTEXT & feedVersionMsg & vbCrLf & vbCrLf & SystemTableMessage, False)
+                                MainModule.WriteToBadDataOutputFile(PCHFDLTEXT & " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric" & vbCrLf & vbCrLf & SystemTableMessage, False)
                             End SyncLock
                             SystemTableMessage = ""
                         End If
@@ -1141,9 +1137,8 @@ Module ReadHFDLSquitterDataModule
             SystemTableMessage = SplitArray(1)                                                  '" DB = 1001" & CRLF & "Tue Nov 24 11:36:00 (2020) UTC   GND= LARS  Active freqs (Hz)-LARS 8825000.0 KHz 11396000.0 KHz 13354000.0 KHz 15025000.0 KHz 17916000.0 KHz   [ 5]"
             DateStartPosition = InStr(SystemTableMessage, languageString)                       'this should be the first character in the system table version text
             If DateStartPosition = 0 Then
-                Dim noVersionMsg As String = " No System Table version in"
                 SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                    MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & noVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
+                    MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " No System Table version in" & vbCrLf & vbCrLf & ReceivedMessage, False)
                 End SyncLock
                 Exit Sub
             Else
@@ -1159,16 +1154,14 @@ Module ReadHFDLSquitterDataModule
                         For i = 0 To UBound(SplitArray)
                             ReceivedMessage = ReceivedMessage & SplitArray(i) & vbCrLf
                         Next
-                        Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber
                         SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                            MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
+                            MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not the same as your defined System Table version " & SystemTableVersionNumber & vbCrLf & vbCrLf & ReceivedMessage, False)
                         End SyncLock
                         ReceivedMessage = ""
                     End If
                 Else
-                    Dim feedVersionMsg As String = " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric"
                     SyncLock MainModule.SyncLocks.WriteToBadDataFileDatalock
-                        MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & feedVersionMsg & vbCrLf & vbCrLf & ReceivedMessage, False)
+                        MainModule.WriteToBadDataOutputFile(MULTIPSKTEXT & " Incoming squitter feed System Table version " & FeedSystemTableVersion & " is not numeric" & vbCrLf & vbCrLf & ReceivedMessage, False)
                     End SyncLock
                     ReceivedMessage = ""
                 End If
