@@ -196,8 +196,8 @@ Partial Public Class MainForm
                             ' This is a section header
                             ' Check it's valid
 
-                            For i1 = 0 To ValidINISettings.Length - 1
-                                If ValidINISettings(i1) = SectionHeader Then
+                            For i = 0 To ValidINISettings.Length - 1
+                                If ValidINISettings(i) = SectionHeader Then
                                     FoundIt = True
                                     Exit For
                                 End If
